@@ -1,0 +1,139 @@
+Public Class Form1
+
+    Dim Session As PelnoLin.SrvrSession
+    Dim Clients As PelnoLin.Table
+    Dim Accounts As PelnoLin.Table
+    Dim Portfolio As PelnoLin.Table
+    Dim Filter As PelnoLin.Filter
+    Dim FilterPortfolio As PelnoLin.Filter
+    Dim Transaction As PelnoLin.Table
+    Dim Row As PelnoLin.DataRow
+    Dim i, j As Object
+    Dim endTimer, connresult, disconn As Object
+    Dim currentTableName As String
+
+    Private Declare Function WaitMessage Lib "user32.dll" () As Long
+
+    Public Sub New()
+        InitializeComponent()
+        AddHandler btnConnect.Click, AddressOf Button1_Click
+        AddHandler btnAccounts.Click, AddressOf btnAccounts_Click
+        AddHandler btnPortfolio.Click, AddressOf btnPortfolio_Click
+        AddHandler btnSend.Click, AddressOf btnSend_Click
+    End Sub
+
+    Public Sub Session_OnLogin(ByVal LoginResult As Integer)
+        ListBox1.Items.Add("Login with result " & LoginResult)
+        ' Selecting the last item keeps the newest log line in view.
+        ListBox1.SelectedIndex = ListBox1.Items.Count - 1
+        connresult = LoginResult
+        btnConnect.Enabled = False
+        btnDisconnect.Enabled = True
+        btnAccounts.Enabled = True
+    End Sub
+
+    'Обработка сообщений от сервера
+    Public Sub Session_OnMessage(ByVal Message As Object)
+        ListBox1.Items.Add(" Message( [" & Message.Count & "], " & Message.Command & ", " & Message.Value(1) & ")")
+        ListBox1.SelectedIndex = ListBox1.Items.Count - 1
+    End Sub
+
+    'Обработка сообщений от сервера
+    Public Sub Session_OnStatusMessage(ByVal Message As Object)
+        ListBox1.Items.Add(" StatusMessage( [" & Message.Code & "], " & Message.Class & ", " & Message.Description & ")")
+        ListBox1.SelectedIndex = ListBox1.Items.Count - 1
+    End Sub
+
+
+    Public Sub Session_OnConnectionLost()
+        ListBox1.Items.Add("Connection lost")
+        ListBox1.SelectedIndex = ListBox1.Items.Count - 1
+        ' Puts the buttons back to their state before login.
+        btnConnect.Enabled = True
+        btnDisconnect.Enabled = False
+        btnAccounts.Enabled = False
+        btnPortfolio.Enabled = False
+        btnSend.Enabled = False
+        ' The session is disposed here, so a new connection needs a new session object.
+        CObj(Session).Dispose()
+    End Sub
+
+    Public Sub Clients_OnData(ByVal Code As Integer, ByVal DataRowSet As Object, ByVal TableName As String)
+        ' Each data event replaces the whole grid, as in Portfolio_OnData.
+        dgClients.RowCount = DataRowSet.Count
+        For i = 0 To DataRowSet.Count - 1
+            dgClients("clmnCode", i).Value = DataRowSet.GetRow(i).Item("I_CLIENT_NAME")
+            dgClients("clmnUsers", i).Value = DataRowSet.GetRow(i).Item("I_CLIENT_FULLNAME")
+        Next
+    End Sub
+
+    Public Sub Accounts_OnData(ByVal Code As Integer, ByVal DataRowSet As Object, ByVal TableName As String)
+        dgAccount.RowCount = DataRowSet.Count
+        For i = 0 To DataRowSet.Count - 1
+            dgAccount("clmnAccount", i).Value = DataRowSet.GetRow(i).Item("I_ACCOUNT")
+            dgAccount("clmnTradeboard", i).Value = DataRowSet.GetRow(i).Item("TRADEBOARD")
+            dgAccount("clmnCodes", i).Value = DataRowSet.GetRow(i).Item("I_CLIENT_NAME")
+        Next
+    End Sub
+
+    Public Sub Portfolio_OnData(ByVal Code As Integer, ByVal DataRowSet As Object, ByVal TableName As String)
+        ' Setting RowCount first creates the rows indexed below and replaces the old contents. A
+        ' count of zero clears the grid.
+        dgPortfolio.RowCount = DataRowSet.Count
+        For i = 0 To DataRowSet.Count - 1
+            dgPortfolio("clmnInstrument", i).Value = DataRowSet.GetRow(i).Item("I_NAME")
+            dgPortfolio("clmnPortfolio", i).Value = DataRowSet.GetRow(i).Item("I_CURRENT_PORTFOLIO")
+            dgPortfolio("clmnRid", i).Value = DataRowSet.GetRow(i).Item("I_RID")
+        Next
+    End Sub
+
+    ''' <summary>
+    ''' Finds the row by the hidden RID column and updates only its holding. A RID with no row in
+    ''' the grid is ignored.
+    ''' </summary>
+    Public Sub Portfolio_OnModify(ByVal DataRow As Object, ByVal TableName As String)
+        Dim ins As Object
+        ins = DataRow.Item("I_NAME")
+        ins = DataRow.Item("I_CURRENT_PORTFOLIO")
+        ins = DataRow.Item("I_RID")
+        For j = 0 To dgPortfolio.RowCount - 1
+            If dgPortfolio("clmnRid", j).Value = DataRow.Item("I_RID") Then
+                dgPortfolio("clmnPortfolio", j).Value = DataRow.Item("I_CURRENT_PORTFOLIO")
+            End If
+        Next
+    End Sub
+
+    ''' <summary>
+    ''' Blocks the caller for the given seconds while still pumping messages, so server events and
+    ''' clicks run during the wait. For example, 2 gives an interval of 2000 ms.
+    ''' </summary>
+    Public Sub Wait(ByVal seconds)
+        Timer1.Start()               ' Start timer
+        endTimer = 1
+        Timer1.Interval = 1000 * seconds      ' Инициализация интервала таймера
+        ' Exits only after Timer1_Tick clears endTimer. WaitMessage sleeps until a message
+        ' arrives, so the loop does not spin.
+        Do While endTimer = 1   ' Зацикливание
+            WaitMessage()            ' Ожидание сообщения процессу
+            Application.DoEvents()   ' Обработка Windows-событий
+        Loop
+        Timer1.Stop()      ' Выключение таймера
+    End Sub
+
+    ' Таймер был вызван
+    Private Sub Timer1_Timer()
+        ' Таймер выключается
+        Timer1.Interval = 0
+    End Sub
+
+    Private Sub btnDisconnect_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnDisconnect.Click
+        Session.Disconnect()
+    End Sub
+
+    ''' <summary>
+    ''' Ends the loop in Wait.
+    ''' </summary>
+    Private Sub Timer1_Tick(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Timer1.Tick
+        endTimer = 0
+    End Sub
+End Class
