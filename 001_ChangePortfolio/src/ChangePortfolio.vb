@@ -17,6 +17,18 @@ Public Module GlobalModule
     Public pstrings() As String = {("Financial P/L Only"), ("Uncovered Deliverable Positions Only"), "Non-Dividend Paying Deliverable Positions Only", (ClientModule.ExciseTax), "Deliverable Positions Only", (ClientModule.MarketValue), ("Non-Zero Deliverable Positions Only"), (ClientModule.RateOfReturn), (ClientModule.AnnualizedRateOfReturn)}
 
 End Module
+
+''' <summary>
+''' Display names of the client's portfolio measures
+''' </summary>
+Public Module ClientModule
+
+    Public Const ExciseTax As String = "Excise Tax Only"
+    Public Const MarketValue As String = "Market Value Only"
+    Public Const RateOfReturn As String = "Rate of Return Only"
+    Public Const AnnualizedRateOfReturn As String = "Annualized Rate of Return Only"
+
+End Module
 #End Region
 
 #Region "Thread Safe Invocation Class"

@@ -6,7 +6,7 @@ Public Class Form1
     Dim Portfolio As PelnoLin.Table
     Dim Filter As PelnoLin.Filter
     Dim FilterPortfolio As PelnoLin.Filter
-    Dim Transaction As PelnoLin.Table
+    Dim Transaction As PelnoLin.Transaction
     Dim Row As PelnoLin.DataRow
     Dim i, j As Object
     Dim endTimer, connresult, disconn As Object
@@ -20,6 +20,91 @@ Public Class Form1
         AddHandler btnAccounts.Click, AddressOf btnAccounts_Click
         AddHandler btnPortfolio.Click, AddressOf btnPortfolio_Click
         AddHandler btnSend.Click, AddressOf btnSend_Click
+    End Sub
+
+    ''' <summary>
+    ''' Connects a new session with the login fields, waits a second for the login, and then
+    ''' requests the client list.
+    ''' </summary>
+    Private Sub Button1_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
+        Session = CreateObject("PelnoLin.SrvrSession")
+        AddHandler Session.OnLogin, AddressOf Session_OnLogin
+        AddHandler Session.OnConnectionLost, AddressOf Session_OnConnectionLost
+        AddHandler Session.OnMessage, AddressOf Session_OnMessage
+        AddHandler Session.OnStatusMessage, AddressOf Session_OnStatusMessage
+        Session.ServerAddress = tbServer.Text
+        Session.ServerPort = tbPort.Text
+        Session.UserName = tbLogin.Text
+        Session.Password = tbPassword.Text
+        connresult = Nothing
+        Session.Connect()
+        Wait(1)
+        If connresult IsNot Nothing AndAlso connresult = 0 Then
+            Clients = CreateObject("PelnoLin.Table")
+            AddHandler Clients.OnData, AddressOf Clients_OnData
+            Clients.Open(Session, "CLIENTS", PelnoLin.ETableType.tabNoneAddr)
+            Clients.GetData()
+        End If
+    End Sub
+
+    ''' <summary>
+    ''' Requests the accounts of the client whose code is in tbCode.
+    ''' </summary>
+    Private Sub btnAccounts_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
+        Accounts = CreateObject("PelnoLin.Table")
+        AddHandler Accounts.OnData, AddressOf Accounts_OnData
+        Accounts.Open(Session, "ACCOUNTS", PelnoLin.ETableType.tabNoneAddr)
+        Filter = CreateObject("PelnoLin.Filter")
+        Filter.Add("I_CLIENT_NAME", PelnoLin.ECondition.conEqual, tbCode.Text)
+        Accounts.GetData(Filter)
+        btnPortfolio.Enabled = True
+    End Sub
+
+    ''' <summary>
+    ''' Requests the client's portfolio on the chosen tradeboard, or on all of them while none is
+    ''' chosen, and keeps it up to date through Portfolio_OnModify.
+    ''' </summary>
+    Private Sub btnPortfolio_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
+        Portfolio = CreateObject("PelnoLin.Table")
+        AddHandler Portfolio.OnData, AddressOf Portfolio_OnData
+        AddHandler Portfolio.OnModify, AddressOf Portfolio_OnModify
+        Portfolio.Open(Session, "PORTFOLIO", PelnoLin.ETableType.tabNoneAddr)
+        FilterPortfolio = CreateObject("PelnoLin.Filter")
+        FilterPortfolio.Add("I_CLIENT_NAME", PelnoLin.ECondition.conEqual, tbCode.Text)
+        If cbTradeboard.Text <> "" Then
+            FilterPortfolio.Add("TRADEBOARD", PelnoLin.ECondition.conEqual, cbTradeboard.Text)
+        End If
+        Portfolio.GetData(FilterPortfolio)
+        Portfolio.SetOnlineUpdates(PelnoLin.ESubscribtion.subEnabled)
+        btnSend.Enabled = True
+    End Sub
+
+    ''' <summary>
+    ''' Sends a transaction that changes the client's holding of the instrument on the tradeboard
+    ''' by numValue, up or down as the radio buttons say.
+    ''' </summary>
+    Private Sub btnSend_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
+        Transaction = CreateObject("PelnoLin.Transaction")
+        Transaction.Open(Session, "PORTFOLIO", PelnoLin.ETableType.tabNoneAddr)
+        Row = CreateObject("PelnoLin.DataRow")
+        Row("I_CLIENT_NAME") = tbCode.Text
+        Row("TRADEBOARD") = tbTradeboard.Text
+        Row("I_NAME") = tbInstrumentName.Text
+        If rbIncrease.Checked Then
+            Row("I_CURRENT_PORTFOLIO") = numValue.Value
+        Else
+            Row("I_CURRENT_PORTFOLIO") = -numValue.Value
+        End If
+        Transaction.Execute(Row)
+    End Sub
+
+    ''' <summary>
+    ''' Adds a line to the log and shows or hides the log; ThreadSafeInvocation.ShowStatus calls it.
+    ''' </summary>
+    Public Sub SetErrorEventLogStatus(ByVal text As String, ByVal show As Boolean)
+        ListBox1.Items.Add(text)
+        ListBox1.SelectedIndex = ListBox1.Items.Count - 1
+        ListBox1.Visible = show
     End Sub
 
     Public Sub Session_OnLogin(ByVal LoginResult As Integer)

@@ -12,6 +12,19 @@ using System.Threading;
 
 namespace PelnoLin
 {
+    [Guid("5C4B2F1E-6D2A-4F7B-9B8E-3A1C0D9E7F21")]
+    [ComImport]
+    public interface DataRow : IDataRow
+    {
+    }
+
+    [Guid("28A6B3D1-E795-4E0E-A1A5-D28217E510C1")]
+    [CoClass(typeof(DataRowSetClass))]
+    [ComImport]
+    public interface DataRowSet : IDataRowSet
+    {
+    }
+
     /// <summary>
     /// Creating this class with new activates the COM object named by its Guid. Every method is
     /// implemented by the runtime, which forwards the call to that object.
@@ -22,6 +35,8 @@ namespace PelnoLin
     [ComImport]
     public class DataRowSetClass : IDataRowSet, DataRowSet
     {
+        [DispId(1)]
+        public virtual extern int Count { [DispId(1), MethodImpl(MethodImplOptions.InternalCall, MethodCodeType = MethodCodeType.Runtime)] get; }
         /// <summary>
         /// The row comes back as an IDispatch and is typed as object, so callers reach it
         /// late-bound or through a cast.
@@ -77,6 +92,13 @@ namespace PelnoLin
         tabNoneAddr
     }
 
+    [Guid("E57A25C6-9F96-45AB-8638-47DDC7BB5C35")]
+    [CoClass(typeof(FilterClass))]
+    [ComImport]
+    public interface Filter : IFilter
+    {
+    }
+
     [TypeLibType((short)2)]
     [Guid("626D757F-009E-483B-AFDF-28D6793DB03E")]
     [ClassInterface(ClassInterfaceType.None)]
@@ -93,6 +115,21 @@ namespace PelnoLin
         [DispId(2)]
         [MethodImpl(MethodImplOptions.InternalCall, MethodCodeType = MethodCodeType.Runtime)]
         public virtual extern void Add([MarshalAs(UnmanagedType.Struct), In] ref object pIndexVar, [In] ECondition Condition, [MarshalAs(UnmanagedType.Struct), In] ref object pVal);
+        [DispId(3)]
+        public virtual extern object Structure { [DispId(3), MethodImpl(MethodImplOptions.InternalCall, MethodCodeType = MethodCodeType.Runtime)] [return: MarshalAs(UnmanagedType.IDispatch)] get; [DispId(3), MethodImpl(MethodImplOptions.InternalCall, MethodCodeType = MethodCodeType.Runtime)] [param: MarshalAs(UnmanagedType.IDispatch)] set; }
+    }
+
+    /// <summary>
+    /// Item is the default member, so a caller reads and writes a field by its name or by its
+    /// index in the table's structure.
+    /// </summary>
+    [TypeLibType(4288)]
+    [Guid("6E0F5A3B-2C8D-4B1A-8F7E-1D2C3B4A5968")]
+    [ComImport]
+    public interface IDataRow
+    {
+        [DispId(0)]
+        object this[[In, MarshalAs(UnmanagedType.Struct)] object Index] { [DispId(0), MethodImpl(MethodImplOptions.InternalCall, MethodCodeType = MethodCodeType.Runtime)] [return: MarshalAs(UnmanagedType.Struct)] get; [DispId(0), MethodImpl(MethodImplOptions.InternalCall, MethodCodeType = MethodCodeType.Runtime)] [param: MarshalAs(UnmanagedType.Struct)] set; }
     }
 
     [TypeLibType(4288)]
@@ -100,6 +137,8 @@ namespace PelnoLin
     [ComImport]
     public interface IDataRowSet
     {
+        [DispId(1)]
+        int Count { [DispId(1), MethodImpl(MethodImplOptions.InternalCall, MethodCodeType = MethodCodeType.Runtime)] get; }
         [MethodImpl(MethodImplOptions.InternalCall, MethodCodeType = MethodCodeType.Runtime)]
         [return: MarshalAs(UnmanagedType.IDispatch)]
         [DispId(2)]
@@ -117,6 +156,8 @@ namespace PelnoLin
         [DispId(2)]
         [MethodImpl(MethodImplOptions.InternalCall, MethodCodeType = MethodCodeType.Runtime)]
         void Add([MarshalAs(UnmanagedType.Struct), In] ref object pIndexVar, [In] ECondition Condition, [MarshalAs(UnmanagedType.Struct), In] ref object pVal);
+        [DispId(3)]
+        object Structure { [DispId(3), MethodImpl(MethodImplOptions.InternalCall, MethodCodeType = MethodCodeType.Runtime)] [return: MarshalAs(UnmanagedType.IDispatch)] get; [DispId(3), MethodImpl(MethodImplOptions.InternalCall, MethodCodeType = MethodCodeType.Runtime)] [param: MarshalAs(UnmanagedType.IDispatch)] set; }
     }
 
     [TypeLibType(4288)]
@@ -148,12 +189,22 @@ namespace PelnoLin
     [ComImport]
     public interface ISrvrSession
     {
+        [DispId(1)]
+        string ServerAddress { [DispId(1), MethodImpl(MethodImplOptions.InternalCall, MethodCodeType = MethodCodeType.Runtime)] [return: MarshalAs(UnmanagedType.BStr)] get; [DispId(1), MethodImpl(MethodImplOptions.InternalCall, MethodCodeType = MethodCodeType.Runtime)] [param: MarshalAs(UnmanagedType.BStr)] set; }
+        [DispId(2)]
+        int ServerPort { [DispId(2), MethodImpl(MethodImplOptions.InternalCall, MethodCodeType = MethodCodeType.Runtime)] get; [DispId(2), MethodImpl(MethodImplOptions.InternalCall, MethodCodeType = MethodCodeType.Runtime)] set; }
+        [DispId(3)]
+        string UserName { [DispId(3), MethodImpl(MethodImplOptions.InternalCall, MethodCodeType = MethodCodeType.Runtime)] [return: MarshalAs(UnmanagedType.BStr)] get; [DispId(3), MethodImpl(MethodImplOptions.InternalCall, MethodCodeType = MethodCodeType.Runtime)] [param: MarshalAs(UnmanagedType.BStr)] set; }
+        [DispId(4)]
+        string Password { [DispId(4), MethodImpl(MethodImplOptions.InternalCall, MethodCodeType = MethodCodeType.Runtime)] [return: MarshalAs(UnmanagedType.BStr)] get; [DispId(4), MethodImpl(MethodImplOptions.InternalCall, MethodCodeType = MethodCodeType.Runtime)] [param: MarshalAs(UnmanagedType.BStr)] set; }
         [MethodImpl(MethodImplOptions.InternalCall, MethodCodeType = MethodCodeType.Runtime)]
         [DispId(5)]
         void Connect();
         [MethodImpl(MethodImplOptions.InternalCall, MethodCodeType = MethodCodeType.Runtime)]
         [DispId(6)]
         void Disconnect();
+        [DispId(7)]
+        string CatalogName { [DispId(7), MethodImpl(MethodImplOptions.InternalCall, MethodCodeType = MethodCodeType.Runtime)] [return: MarshalAs(UnmanagedType.BStr)] get; [DispId(7), MethodImpl(MethodImplOptions.InternalCall, MethodCodeType = MethodCodeType.Runtime)] [param: MarshalAs(UnmanagedType.BStr)] set; }
         /// <summary>
         /// All four names are marshaled as BSTRs. A null string arrives on the server as a null
         /// BSTR.
@@ -164,6 +215,26 @@ namespace PelnoLin
         [MethodImpl(MethodImplOptions.InternalCall, MethodCodeType = MethodCodeType.Runtime)]
         [DispId(9)]
         void CryptoStop();
+        [DispId(10)]
+        string JournalName { [DispId(10), MethodImpl(MethodImplOptions.InternalCall, MethodCodeType = MethodCodeType.Runtime)] [return: MarshalAs(UnmanagedType.BStr)] get; [DispId(10), MethodImpl(MethodImplOptions.InternalCall, MethodCodeType = MethodCodeType.Runtime)] [param: MarshalAs(UnmanagedType.BStr)] set; }
+    }
+
+    /// <summary>
+    /// Message is the server's Message object that the status refers to, passed as an IDispatch.
+    /// </summary>
+    [TypeLibType(4288)]
+    [Guid("3F8A1B2C-7D4E-4A5F-B6C7-D8E9F0A1B2C3")]
+    [ComImport]
+    public interface IStatusMessage
+    {
+        [DispId(1)]
+        int Code { [DispId(1), MethodImpl(MethodImplOptions.InternalCall, MethodCodeType = MethodCodeType.Runtime)] get; }
+        [DispId(2)]
+        int Class { [DispId(2), MethodImpl(MethodImplOptions.InternalCall, MethodCodeType = MethodCodeType.Runtime)] get; }
+        [DispId(3)]
+        string Description { [DispId(3), MethodImpl(MethodImplOptions.InternalCall, MethodCodeType = MethodCodeType.Runtime)] [return: MarshalAs(UnmanagedType.BStr)] get; }
+        [DispId(4)]
+        object Message { [DispId(4), MethodImpl(MethodImplOptions.InternalCall, MethodCodeType = MethodCodeType.Runtime)] [return: MarshalAs(UnmanagedType.IDispatch)] get; }
     }
 
     [TypeLibType(4288)]
@@ -247,6 +318,8 @@ namespace PelnoLin
         [DispId(1)]
         [MethodImpl(MethodImplOptions.InternalCall, MethodCodeType = MethodCodeType.Runtime)]
         int GetData([In, MarshalAs(UnmanagedType.Struct), Optional] object Filter);
+        [DispId(2)]
+        object Structure { [DispId(2), MethodImpl(MethodImplOptions.InternalCall, MethodCodeType = MethodCodeType.Runtime)] [return: MarshalAs(UnmanagedType.IDispatch)] get; }
         /// <summary>
         /// The session travels as an IDispatch, so a SrvrSessionClass instance can be passed
         /// directly.
@@ -308,6 +381,13 @@ namespace PelnoLin
         void Open([MarshalAs(UnmanagedType.IDispatch), In] object SrvrSession, [MarshalAs(UnmanagedType.BStr), In] string Name, [In] ETableType Type);
     }
 
+    [Guid("932B092F-4182-40EA-B2C8-314032B8B2A1")]
+    [CoClass(typeof(MessageClass))]
+    [ComImport]
+    public interface Message : IMessage
+    {
+    }
+
     [TypeLibType(2)]
     [Guid("B01E956E-EC4D-470A-B717-B1FE6F892921")]
     [ClassInterface(ClassInterfaceType.None)]
@@ -329,6 +409,13 @@ namespace PelnoLin
         public virtual extern int Command();
     }
 
+    [Guid("5194DAD8-D42B-49E6-9065-E576C66E34E2")]
+    [CoClass(typeof(SrvrSessionClass))]
+    [ComImport]
+    public interface SrvrSession : ISrvrSession, _ISrvrSessionEvents_Event
+    {
+    }
+
     /// <summary>
     /// The source interface names form a null-separated list ended by a double null. Through them
     /// the runtime ties the events of the event interface to this class.
@@ -340,24 +427,68 @@ namespace PelnoLin
     [ComImport]
     public class SrvrSessionClass : ISrvrSession, SrvrSession, _ISrvrSessionEvents_Event
     {
+        [DispId(1)]
+        public virtual extern string ServerAddress { [DispId(1), MethodImpl(MethodImplOptions.InternalCall, MethodCodeType = MethodCodeType.Runtime)] [return: MarshalAs(UnmanagedType.BStr)] get; [DispId(1), MethodImpl(MethodImplOptions.InternalCall, MethodCodeType = MethodCodeType.Runtime)] [param: MarshalAs(UnmanagedType.BStr)] set; }
+        [DispId(2)]
+        public virtual extern int ServerPort { [DispId(2), MethodImpl(MethodImplOptions.InternalCall, MethodCodeType = MethodCodeType.Runtime)] get; [DispId(2), MethodImpl(MethodImplOptions.InternalCall, MethodCodeType = MethodCodeType.Runtime)] set; }
+        [DispId(3)]
+        public virtual extern string UserName { [DispId(3), MethodImpl(MethodImplOptions.InternalCall, MethodCodeType = MethodCodeType.Runtime)] [return: MarshalAs(UnmanagedType.BStr)] get; [DispId(3), MethodImpl(MethodImplOptions.InternalCall, MethodCodeType = MethodCodeType.Runtime)] [param: MarshalAs(UnmanagedType.BStr)] set; }
+        [DispId(4)]
+        public virtual extern string Password { [DispId(4), MethodImpl(MethodImplOptions.InternalCall, MethodCodeType = MethodCodeType.Runtime)] [return: MarshalAs(UnmanagedType.BStr)] get; [DispId(4), MethodImpl(MethodImplOptions.InternalCall, MethodCodeType = MethodCodeType.Runtime)] [param: MarshalAs(UnmanagedType.BStr)] set; }
         [DispId(5)]
         [MethodImpl(MethodImplOptions.InternalCall, MethodCodeType = MethodCodeType.Runtime)]
         public virtual extern void Connect();
         [MethodImpl(MethodImplOptions.InternalCall, MethodCodeType = MethodCodeType.Runtime)]
         [DispId(6)]
         public virtual extern void Disconnect();
+        [DispId(7)]
+        public virtual extern string CatalogName { [DispId(7), MethodImpl(MethodImplOptions.InternalCall, MethodCodeType = MethodCodeType.Runtime)] [return: MarshalAs(UnmanagedType.BStr)] get; [DispId(7), MethodImpl(MethodImplOptions.InternalCall, MethodCodeType = MethodCodeType.Runtime)] [param: MarshalAs(UnmanagedType.BStr)] set; }
         [DispId(8)]
         [MethodImpl(MethodImplOptions.InternalCall, MethodCodeType = MethodCodeType.Runtime)]
         public virtual extern void CryptoStart([MarshalAs(UnmanagedType.BStr), In] string FileName, [In, MarshalAs(UnmanagedType.BStr)] string BaseName, [MarshalAs(UnmanagedType.BStr), In] string NodeName, [MarshalAs(UnmanagedType.BStr), In] string RemoteName);
         [DispId(9)]
         [MethodImpl(MethodImplOptions.InternalCall, MethodCodeType = MethodCodeType.Runtime)]
         public virtual extern void CryptoStop();
+        [DispId(10)]
+        public virtual extern string JournalName { [DispId(10), MethodImpl(MethodImplOptions.InternalCall, MethodCodeType = MethodCodeType.Runtime)] [return: MarshalAs(UnmanagedType.BStr)] get; [DispId(10), MethodImpl(MethodImplOptions.InternalCall, MethodCodeType = MethodCodeType.Runtime)] [param: MarshalAs(UnmanagedType.BStr)] set; }
+        public virtual extern event _ISrvrSessionEvents_OnLoginEventHandler OnLogin;
+        public virtual extern event _ISrvrSessionEvents_OnConnectionLostEventHandler OnConnectionLost;
+        public virtual extern event _ISrvrSessionEvents_OnMessageEventHandler OnMessage;
+        public virtual extern event _ISrvrSessionEvents_OnStatusMessageEventHandler OnStatusMessage;
     }
+
+    [Guid("4A7C9E1D-3B5F-4D8A-9C2E-6F1B3D5A7C9E")]
+    [ComImport]
+    public interface StatusMessage : IStatusMessage
+    {
+    }
+
+    [Guid("1361B71C-8791-4C97-A528-77A09DC89959")]
+    [CoClass(typeof(StructureClass))]
+    [ComImport]
+    public interface Structure : IStructure2
+    {
+    }
+
+    [Guid("817A4470-30C6-40B2-8B1E-0C6C0E31FB55")]
+    [CoClass(typeof(TableClass))]
+    [ComImport]
+    public interface Table : ITable, _ITableEvents_Event
+    {
+    }
+
+    [Guid("BC7CC7EC-D9D1-4271-8B31-F99BE3C5A9F0")]
+    [CoClass(typeof(TransactionClass))]
+    [ComImport]
+    public interface Transaction : ITransaction, _ITransactionEvents_Event
+    {
+    }
+
     /// <summary>
     /// Bridges the session's COM connection point to .NET event handlers. Each subscribed handler
     /// is wrapped in a sink helper that stays advised until the same handler is removed.
     /// </summary>
-    internal sealed class _ISrvrSessionEvents_EventProvider : _ISrvrSessionEvents_Event, IDisposable
+    internal sealed partial class _ISrvrSessionEvents_EventProvider : _ISrvrSessionEvents_Event, IDisposable
     {
         private System.Runtime.InteropServices.ComTypes.IConnectionPointContainer m_ConnectionPointContainer;
 
@@ -624,7 +755,7 @@ namespace PelnoLin
 
         public void Dispose()
         {
-            Finalize();
+            typeof(object).GetMethod("Finalize", System.Reflection.BindingFlags.Instance | System.Reflection.BindingFlags.NonPublic).Invoke(this, null);
             GC.SuppressFinalize(this);
         }
     }

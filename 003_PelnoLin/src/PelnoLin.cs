@@ -106,6 +106,9 @@ namespace PelnoLin
 		[MethodImpl(MethodImplOptions.InternalCall)]
 		public virtual extern int GetData([In, Optional, MarshalAs(UnmanagedType.Struct)] object Filter);
 
+		[DispId(2)]
+		public virtual extern object Structure { [DispId(2), MethodImpl(MethodImplOptions.InternalCall)] [return: MarshalAs(UnmanagedType.IDispatch)] get; }
+
 		/// <summary>
 		/// SrvrSession is passed as IDispatch, so it must be a COM object that exposes IDispatch,
 		/// and the native component checks what it is.
@@ -169,6 +172,15 @@ namespace PelnoLin
 		[DispId(17)]
 		[MethodImpl(MethodImplOptions.InternalCall)]
 		public virtual extern void ClearRetrieveUpdateFields();
+
+		public virtual extern event _ITableEvents_OnDataEventHandler OnData;
+		public virtual extern event _ITableEvents_OnDataCompleteEventHandler OnDataComplete;
+		public virtual extern event _ITableEvents_OnClearEventHandler OnClear;
+		public virtual extern event _ITableEvents_OnCloseEventHandler OnClose;
+		public virtual extern event _ITableEvents_OnInsertEventHandler OnInsert;
+		public virtual extern event _ITableEvents_OnModifyEventHandler OnModify;
+		public virtual extern event _ITableEvents_OnDeleteEventHandler OnDelete;
+		public virtual extern event _ITableEvents_OnPartInsertEventHandler OnPartInsert;
 	}
 
 
@@ -190,6 +202,8 @@ namespace PelnoLin
 		[DispId(5)]
 		[MethodImpl(MethodImplOptions.InternalCall)]
 		public virtual extern void Open([In, MarshalAs(UnmanagedType.IDispatch)] object SrvrSession, [In, MarshalAs(UnmanagedType.BStr)] string Name, [In] ETableType Type);
+
+		public virtual extern event _ITransactionEvents_OnCloseEventHandler OnClose;
 	}
 
 
@@ -234,6 +248,52 @@ namespace PelnoLin
 
 	[ComVisible(false)]
 	public delegate void _ISrvrSessionEvents_OnStatusMessageEventHandler([In, MarshalAs(UnmanagedType.IDispatch)] object pStatusMessage);
+
+	/// <summary>
+	/// The .NET face of the session's source interface: the runtime creates the provider named here
+	/// with the session object, and adding a handler advises a sink on its connection point.
+	/// </summary>
+	[ComEventInterface(typeof(_ISrvrSessionEvents), typeof(_ISrvrSessionEvents_EventProvider))]
+	[TypeLibType(TypeLibTypeFlags.FHidden)]
+	[ComVisible(false)]
+	public interface _ISrvrSessionEvents_Event
+	{
+		event _ISrvrSessionEvents_OnLoginEventHandler OnLogin;
+		event _ISrvrSessionEvents_OnConnectionLostEventHandler OnConnectionLost;
+		event _ISrvrSessionEvents_OnMessageEventHandler OnMessage;
+		event _ISrvrSessionEvents_OnStatusMessageEventHandler OnStatusMessage;
+	}
+
+	/// <summary>
+	/// The event half of the provider: each event forwards to the provider's add_ and remove_
+	/// methods, which advise and unadvise one sink helper per handler.
+	/// </summary>
+	internal sealed partial class _ISrvrSessionEvents_EventProvider
+	{
+		event _ISrvrSessionEvents_OnLoginEventHandler _ISrvrSessionEvents_Event.OnLogin
+		{
+			add { add_OnLogin(value); }
+			remove { remove_OnLogin(value); }
+		}
+
+		event _ISrvrSessionEvents_OnConnectionLostEventHandler _ISrvrSessionEvents_Event.OnConnectionLost
+		{
+			add { add_OnConnectionLost(value); }
+			remove { remove_OnConnectionLost(value); }
+		}
+
+		event _ISrvrSessionEvents_OnMessageEventHandler _ISrvrSessionEvents_Event.OnMessage
+		{
+			add { add_OnMessage(value); }
+			remove { remove_OnMessage(value); }
+		}
+
+		event _ISrvrSessionEvents_OnStatusMessageEventHandler _ISrvrSessionEvents_Event.OnStatusMessage
+		{
+			add { add_OnStatusMessage(value); }
+			remove { remove_OnStatusMessage(value); }
+		}
+	}
 
 	/// <summary>
 	/// Table callbacks carry the table name, so one handler can serve several open tables and tell
@@ -315,6 +375,79 @@ namespace PelnoLin
 	[ComVisible(false)]
 	public delegate void _ITableEvents_OnPartInsertEventHandler([In, MarshalAs(UnmanagedType.IDispatch)] object NiDataRow, [In, MarshalAs(UnmanagedType.BStr)] string TableName);
 
+	/// <summary>
+	/// The .NET face of the table's source interface, joined through its provider.
+	/// </summary>
+	[ComEventInterface(typeof(_ITableEvents), typeof(_ITableEvents_EventProvider))]
+	[TypeLibType(TypeLibTypeFlags.FHidden)]
+	[ComVisible(false)]
+	public interface _ITableEvents_Event
+	{
+		event _ITableEvents_OnDataEventHandler OnData;
+		event _ITableEvents_OnDataCompleteEventHandler OnDataComplete;
+		event _ITableEvents_OnClearEventHandler OnClear;
+		event _ITableEvents_OnCloseEventHandler OnClose;
+		event _ITableEvents_OnInsertEventHandler OnInsert;
+		event _ITableEvents_OnModifyEventHandler OnModify;
+		event _ITableEvents_OnDeleteEventHandler OnDelete;
+		event _ITableEvents_OnPartInsertEventHandler OnPartInsert;
+	}
+
+	/// <summary>
+	/// The event half of the provider: each event forwards to the provider's add_ and remove_
+	/// methods, which advise and unadvise one sink helper per handler.
+	/// </summary>
+	internal sealed partial class _ITableEvents_EventProvider
+	{
+		event _ITableEvents_OnDataEventHandler _ITableEvents_Event.OnData
+		{
+			add { add_OnData(value); }
+			remove { remove_OnData(value); }
+		}
+
+		event _ITableEvents_OnDataCompleteEventHandler _ITableEvents_Event.OnDataComplete
+		{
+			add { add_OnDataComplete(value); }
+			remove { remove_OnDataComplete(value); }
+		}
+
+		event _ITableEvents_OnClearEventHandler _ITableEvents_Event.OnClear
+		{
+			add { add_OnClear(value); }
+			remove { remove_OnClear(value); }
+		}
+
+		event _ITableEvents_OnCloseEventHandler _ITableEvents_Event.OnClose
+		{
+			add { add_OnClose(value); }
+			remove { remove_OnClose(value); }
+		}
+
+		event _ITableEvents_OnInsertEventHandler _ITableEvents_Event.OnInsert
+		{
+			add { add_OnInsert(value); }
+			remove { remove_OnInsert(value); }
+		}
+
+		event _ITableEvents_OnModifyEventHandler _ITableEvents_Event.OnModify
+		{
+			add { add_OnModify(value); }
+			remove { remove_OnModify(value); }
+		}
+
+		event _ITableEvents_OnDeleteEventHandler _ITableEvents_Event.OnDelete
+		{
+			add { add_OnDelete(value); }
+			remove { remove_OnDelete(value); }
+		}
+
+		event _ITableEvents_OnPartInsertEventHandler _ITableEvents_Event.OnPartInsert
+		{
+			add { add_OnPartInsert(value); }
+			remove { remove_OnPartInsert(value); }
+		}
+	}
+
 	[Guid("A3454F96-0C0C-4B9B-B87F-FD6C46E18697")]
 	[InterfaceType(ComInterfaceType.InterfaceIsIDispatch)]
 	[TypeLibType(TypeLibTypeFlags.FDispatchable)]
@@ -330,5 +463,29 @@ namespace PelnoLin
 
 	[ComVisible(false)]
 	public delegate void _ITransactionEvents_OnCloseEventHandler();
+
+	/// <summary>
+	/// The .NET face of the transaction's source interface, joined through its provider.
+	/// </summary>
+	[ComEventInterface(typeof(_ITransactionEvents), typeof(_ITransactionEvents_EventProvider))]
+	[TypeLibType(TypeLibTypeFlags.FHidden)]
+	[ComVisible(false)]
+	public interface _ITransactionEvents_Event
+	{
+		event _ITransactionEvents_OnCloseEventHandler OnClose;
+	}
+
+	/// <summary>
+	/// The event half of the provider: each event forwards to the provider's add_ and remove_
+	/// methods, which advise and unadvise one sink helper per handler.
+	/// </summary>
+	internal sealed partial class _ITransactionEvents_EventProvider
+	{
+		event _ITransactionEvents_OnCloseEventHandler _ITransactionEvents_Event.OnClose
+		{
+			add { add_OnClose(value); }
+			remove { remove_OnClose(value); }
+		}
+	}
 
 }
