@@ -12,6 +12,55 @@ Public Class MessageProCrypto
         AddHandler btnConnect.Click, AddressOf btnConnect_Click
     End Sub
 
+    ''' <summary>
+    ''' Connects a new session, encrypted while cbCrypto is checked, waits a second for the login,
+    ''' and then requests the table named in tbTableName.
+    ''' </summary>
+    Private Sub btnConnect_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
+        Session = CreateObject("PelnoLin.SrvrSession")
+        AddHandler Session.OnLogin, AddressOf Session_OnLogin
+        AddHandler Session.OnConnectionLost, AddressOf Session_OnConnectionLost
+        AddHandler Session.OnMessage, AddressOf Session_OnMessage
+        AddHandler Session.OnStatusMessage, AddressOf Session_OnStatusMessage
+        If cbCrypto.Checked = True Then
+            Session.CryptoStart("", tbStorage.Text, tbUserCerID.Text, tbServerCerID.Text)
+        End If
+        Session.ServerAddress = tbServer.Text
+        Session.ServerPort = tbPort.Text
+        Session.UserName = tbLogin.Text
+        Session.Password = tbPassword.Text
+        Session.JournalName = tbJournal.Text
+        connresult = Nothing
+        Session.Connect()
+        Wait(1)
+        If connresult IsNot Nothing AndAlso connresult = 0 Then
+            tableName = tbTableName.Text
+            Table = CreateObject("PelnoLin.Table")
+            AddHandler Table.OnData, AddressOf Table_OnData
+            Table.Open(Session, tableName, PelnoLin.ETableType.tabNoneAddr)
+            Table.GetData()
+        End If
+    End Sub
+
+    ''' <summary>
+    ''' Shows the rows in dgTable, one column for each field of the table's structure, named by
+    ''' the field's acronym.
+    ''' </summary>
+    Public Sub Table_OnData(ByVal Code As Integer, ByVal DataRowSet As Object, ByVal TableName As String)
+        dgTable.Columns.Clear()
+        For i = 0 To Table.Structure.Count - 1
+            FieldAcronym = Table.Structure.FieldAcronym(i)
+            dgTable.Columns.Add(FieldAcronym, FieldAcronym)
+        Next
+        For j = 0 To DataRowSet.Count - 1
+            dgTable.Rows.Add()
+            For i = 0 To dgTable.ColumnCount - 1
+                Item = DataRowSet.GetRow(j).Item(i)
+                dgTable(i, j).Value = Item
+            Next
+        Next
+    End Sub
+
 
 #Region "Sleep"
 

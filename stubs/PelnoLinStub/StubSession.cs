@@ -59,7 +59,6 @@ namespace PelnoLinStub
 			crypto = true;
 			cryptoNode = NodeName;
 			cryptoRemote = RemoteName;
-			Journal("CRYPTO START " + FileName + " " + BaseName + " " + NodeName + " " + RemoteName);
 		}
 
 		public void CryptoStop()
