@@ -75,6 +75,21 @@ namespace TestCOM
 		private System.ComponentModel.Container components = null;
 
 		/// <summary>
+		/// Builds the form and the session that every connect reuses, with its login and message
+		/// handlers; status messages go to the same handler as server messages.
+		/// </summary>
+		public MainForm()
+		{
+			InitializeComponent();
+
+			SrvrSession = (SrvrSession)Microsoft.VisualBasic.Interaction.CreateObject("PelnoLin.SrvrSession", "");
+			SrvrSession.OnLogin += new _ISrvrSessionEvents_OnLoginEventHandler(SrvrSession_OnLogin);
+			SrvrSession.OnMessage += new _ISrvrSessionEvents_OnMessageEventHandler(SrvrSession_OnMessage);
+			SrvrSession.OnStatusMessage += new _ISrvrSessionEvents_OnStatusMessageEventHandler(SrvrSession_OnMessage);
+			myFiltr = (Filter)Microsoft.VisualBasic.Interaction.CreateObject("PelnoLin.Filter", "");
+		}
+
+		/// <summary>
 		/// Clean up any resources being used.
 		/// </summary>
 		protected override void Dispose( bool disposing )
@@ -561,11 +576,11 @@ namespace TestCOM
 			// test the same name.
 			if(tableName == "ORDERS")
 			{
-				tblFev.Open(SrvrSession, tableName, ETableType.NET_TABLE_TYPE_FILTER_REQUEST);
+				tblFev.Open(SrvrSession, tableName, ETableType.tabAdrr);
 			}
 			else
 			{
-				tblFev.Open(SrvrSession, tableName, ETableType.NET_TABLE_TYPE_OPEN_REQUEST);
+				tblFev.Open(SrvrSession, tableName, ETableType.tabNoneAddr);
 			}
 
 			lblConnectionStatuseMsg.Text = "Table Opened";
@@ -607,13 +622,112 @@ namespace TestCOM
 		}
 		
 
+		/// <summary>
+		/// Connects the session with the form's settings and a new table object, whose data and
+		/// update events fill the grid. SrvrSession_OnLogin opens the table.
+		/// </summary>
+		private void button1_Click(object sender, System.EventArgs e)
+		{
+			if (!Connected)
+			{
+				tblFev = (Table)Microsoft.VisualBasic.Interaction.CreateObject("PelnoLin.Table", "");
+				tblFev.OnData += new _ITableEvents_OnDataEventHandler(tblFev_OnData);
+				tblFev.OnDataComplete += new _ITableEvents_OnDataCompleteEventHandler(tblFev_OnDataComplete);
+				tblFev.OnInsert += new _ITableEvents_OnInsertEventHandler(tblFev_OnInsert);
+				tblFev.OnModify += new _ITableEvents_OnModifyEventHandler(tblFev_OnModify);
+				myDataSet = new DataSet();
+				tickersNameArray = new ArrayList();
+
+				SrvrSession.ServerAddress = tbServerAddress.Text;
+				SrvrSession.ServerPort = int.Parse(tbPort.Text);
+				SrvrSession.UserName = tbLoginName.Text;
+				SrvrSession.Password = tbPassword.Text;
+				SrvrSession.CatalogName = tbCatalogPath.Text;
+				if (Crypto)
+				{
+					SrvrSession.CryptoStart(cryptoLibrary, keyBase, userKey, serverKey);
+				}
+				else
+				{
+					SrvrSession.CryptoStop();
+				}
+				SrvrSession.Connect();
+			}
+		}
+
+		/// <summary>
+		/// Adds the rows to the grid's table and their tickers (field 1) to the ticker list.
+		/// </summary>
+		private void tblFev_OnData(int Code, object DataRowSet, string TableName)
+		{
+			myDataRowSet = (DataRowSet)DataRowSet;
+			for (int i = 0; i < myDataRowSet.Count; i++)
+			{
+				drFev = (PelnoLin.DataRow)myDataRowSet.GetRow(i);
+				AddTicker(drFev);
+			}
+		}
+
+		private void tblFev_OnInsert(object NiDataRow, string TableName)
+		{
+			drFev = (PelnoLin.DataRow)NiDataRow;
+			AddTicker(drFev);
+		}
+
+		/// <summary>
+		/// Replaces the values of the grid's row that has the same record id (field 0).
+		/// </summary>
+		private void tblFev_OnModify(object NiDataRow, string TableName)
+		{
+			drFev = (PelnoLin.DataRow)NiDataRow;
+			foreach (System.Data.DataRow row in dtTickers.Rows)
+			{
+				if (row[0].Equals(drFev[0]))
+				{
+					for (int i = 0; i < myStructure.Count; i++)
+						row[i] = drFev[i];
+				}
+			}
+		}
+
+		private void AddTicker(PelnoLin.DataRow dataRow)
+		{
+			System.Data.DataRow row = dtTickers.NewRow();
+			for (int i = 0; i < myStructure.Count; i++)
+				row[i] = dataRow[i];
+			dtTickers.Rows.Add(row);
+
+			if (!tickersNameArray.Contains(dataRow[1]))
+				tickersNameArray.Add(dataRow[1]);
+		}
+
+		/// <summary>
+		/// Sends a transaction that places a new record built from the grid's current row.
+		/// </summary>
+		private void btnTransaction_Click(object sender, System.EventArgs e)
+		{
+			if (Connected && dtTickers.Rows.Count > 0)
+			{
+				niTransaction = (Transaction)Microsoft.VisualBasic.Interaction.CreateObject("PelnoLin.Transaction", "");
+				niTransaction.Open(SrvrSession, tableName, ETableType.tabNoneAddr);
+
+				drFev = (PelnoLin.DataRow)Microsoft.VisualBasic.Interaction.CreateObject("PelnoLin.DataRow", "");
+				System.Data.DataRow current = dtTickers.Rows[dgTickers.CurrentRowIndex];
+				for (int i = 0; i < myStructure.Count; i++)
+					drFev[myStructure.FieldName(i)] = current[i];
+
+				niTransaction.Execute(drFev);
+				transactNum++;
+			}
+		}
+
 		private void btnDisconnect_Click(object sender, System.EventArgs e)
 		{
    			// Updates are switched off and filter 0 is deleted before Disconnect, while tblFev is
    			// still set. After this, tblFev and myDataSet are null.
    			if(Connected)
 			{
-				tblFev.SetOnlineUpdates(ESubscribtion.NET_UPDATE_OFF);
+				tblFev.SetOnlineUpdates(ESubscribtion.subDisabled);
 				UpdatesOn = false;
 				btnUpdates.Text = "Updates on";
 				if(SetFilter)
@@ -645,13 +759,13 @@ namespace TestCOM
 			{
 				if (!UpdatesOn)
 				{
-					tblFev.SetOnlineUpdates(ESubscribtion.NET_UPDATE_ON);
+					tblFev.SetOnlineUpdates(ESubscribtion.subEnabled);
 					UpdatesOn = true;
 					btnUpdates.Text = "Updates off";
 				}
 				else
 				{
-					tblFev.SetOnlineUpdates(ESubscribtion.NET_UPDATE_OFF);
+					tblFev.SetOnlineUpdates(ESubscribtion.subDisabled);
 					UpdatesOn = false;
 					btnUpdates.Text = "Updates on";
 				}
@@ -715,7 +829,7 @@ namespace TestCOM
 						selectedTickersArray[k + i] = set.selectedTickersArrey[i];
 						
 						object tempObj1 = set.selectedTickersArrey[i];
-						tblFev.AddUpdateFilter(0, ELogicalOperation.NET_LOGOP_OR, ref data, ECondition.NET_CONDI_EQUAL, ref tempObj1);
+						tblFev.AddUpdateFilter(0, ELogicalOperation.logOr, ref data, ECondition.conEqual, ref tempObj1);
 					}
 					SetFilter = true;	
 				}

@@ -86,10 +86,20 @@ namespace PelnoLinStub
 			}
 		}
 
+		/// <summary>A request on a lost connection goes nowhere; OnConnectionLost has told of the loss.</summary>
 		internal void Send(params string[] tokens)
 		{
-			lock (this)
-				writer.WriteLine(Wire.Join(tokens));
+			try
+			{
+				lock (this)
+					writer.WriteLine(Wire.Join(tokens));
+			}
+			catch (IOException)
+			{
+			}
+			catch (ObjectDisposedException)
+			{
+			}
 		}
 
 		void Listen(StreamReader reader)
@@ -109,6 +119,7 @@ namespace PelnoLinStub
 			catch (ObjectDisposedException)
 			{
 			}
+			reader.Dispose();
 			Journal("CONNECTION LOST");
 			Raise(s => s.OnConnectionLost());
 		}

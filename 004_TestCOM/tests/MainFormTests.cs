@@ -1,0 +1,194 @@
+using System;
+using System.Data;
+using System.IO;
+using System.Linq;
+using System.Threading;
+using System.Windows.Forms;
+using PelnoLinServer;
+using TestCOM;
+using Xunit;
+
+namespace TestCOM.Tests
+{
+	/// <summary>
+	/// Drives the real MainForm on the test's thread against the server stand-in started in-process.
+	/// </summary>
+	public class MainFormTests
+	{
+		static TradingServer StartServer()
+		{
+			SynchronizationContext.SetSynchronizationContext(new WindowsFormsSynchronizationContext());
+			var server = new TradingServer(0, "data.txt");
+			server.Start();
+			return server;
+		}
+
+		static T Find<T>(Form form, string name) where T : Control
+		{
+			return (T)form.Controls.Find(name, true)[0];
+		}
+
+		static bool WaitFor(Func<bool> condition)
+		{
+			DateTime until = DateTime.Now.AddSeconds(10);
+			while (!condition() && DateTime.Now < until)
+			{
+				Application.DoEvents();
+				Thread.Sleep(10);
+			}
+			return condition();
+		}
+
+		static void Click(Form form, string button)
+		{
+			Find<Button>(form, button).PerformClick();
+		}
+
+		static string Status(Form form)
+		{
+			return Find<Label>(form, "lblConnectionStatuseMsg").Text;
+		}
+
+		static DataTable Tickers(Form form)
+		{
+			var grid = Find<DataGrid>(form, "dgTickers");
+			var data = grid.DataSource as DataSet;
+			return data == null ? null : data.Tables["Tickers"];
+		}
+
+		static int Rows(Form form)
+		{
+			DataTable tickers = Tickers(form);
+			return tickers == null ? -1 : tickers.Rows.Count;
+		}
+
+		static int Messages(Form form, string text)
+		{
+			return Find<ListBox>(form, "lbMessages").Items.Cast<object>().Count(item => item.ToString().Contains(text));
+		}
+
+		/// <summary>Answers the next dialog that opens over the form with what a user would do in it.</summary>
+		static void Answer(Form form, Action<Form> answer)
+		{
+			var timer = new System.Windows.Forms.Timer { Interval = 50 };
+			timer.Tick += delegate
+			{
+				Form dialog = Application.OpenForms.Cast<Form>().FirstOrDefault(f => f != form && f.Visible && f.Modal);
+				if (dialog != null)
+				{
+					timer.Stop();
+					answer(dialog);
+				}
+			};
+			timer.Start();
+		}
+
+		static MainForm Connect(TradingServer server, string table)
+		{
+			var form = new MainForm();
+			form.Show();
+			Find<TextBox>(form, "tbServerAddress").Text = "127.0.0.1";
+			Find<TextBox>(form, "tbPort").Text = server.Port.ToString();
+			Find<TextBox>(form, "tbPassword").Text = "secret";
+			Find<TextBox>(form, "textBox1").Text = table;
+			Click(form, "btnConnect");
+			return form;
+		}
+
+		/// <summary>Connects to ORDERS with updates on and waits for its four orders.</summary>
+		static MainForm ConnectWithUpdates(TradingServer server)
+		{
+			MainForm form = Connect(server, "ORDERS");
+			Assert.True(WaitFor(() => Rows(form) == 4));
+			Click(form, "btnUpdates");
+			return form;
+		}
+
+		/// <summary>Sends a transaction from the grid's row and waits for the server's message about it.</summary>
+		static void Transaction(MainForm form, int row)
+		{
+			int before = Messages(form, "Message( [2], 0, ");
+			Find<DataGrid>(form, "dgTickers").CurrentRowIndex = row;
+			Click(form, "btnTransaction");
+			Assert.True(WaitFor(() => Messages(form, "Message( [2], 0, ") == before + 1));
+			for (int i = 0; i < 20; i++)
+			{
+				Application.DoEvents();
+				Thread.Sleep(10);
+			}
+		}
+
+		/// <summary>Picks a file in the open-file dialog that the button shows, as a user types its path.</summary>
+		static void ChooseFile(MainForm form, string button, string path)
+		{
+			Answer(form, dialog =>
+			{
+				dialog.Controls.OfType<ComboBox>().First(c => c.DropDownStyle == ComboBoxStyle.DropDown).Text = path;
+				dialog.Controls.OfType<Button>().First(b => b.Text == "Open").PerformClick();
+			});
+			Click(form, button);
+		}
+
+		static void SetFilter(MainForm form, params string[] tickers)
+		{
+			Answer(form, dialog =>
+			{
+				var list = Find<CheckedListBox>(dialog, "clbTickers");
+				foreach (string ticker in tickers)
+					list.SetItemChecked(list.Items.IndexOf(ticker), true);
+				Click(dialog, "btnOK");
+			});
+			Click(form, "btSetFilter");
+		}
+
+		[Fact]
+		public void Connect_OpensOrders_WithTheCatalogsColumns_AndItsRows()
+		{
+			using (TradingServer server = StartServer())
+			using (MainForm form = Connect(server, "ORDERS"))
+			{
+				Assert.True(WaitFor(() => Rows(form) == 4));
+				Assert.Equal("Table Opened", Status(form));
+				DataTable tickers = Tickers(form);
+				Assert.Equal(new[] { "Order", "Ticker", "Column1", "Side", "Quantity", "Column2" }, tickers.Columns.Cast<DataColumn>().Select(c => c.ColumnName));
+				Assert.Equal("LKOH", tickers.Rows[2]["Ticker"]);
+				Assert.Equal("2870.00", tickers.Rows[2]["Column2"]);
+			}
+		}
+
+		[Fact]
+		public void AnotherTable_IsRead_AndAnUnknownOneIsRefused()
+		{
+			using (TradingServer server = StartServer())
+			using (MainForm accounts = Connect(server, "ACCOUNTS"))
+			using (MainForm unknown = Connect(server, "NOSUCH"))
+			{
+				Assert.True(WaitFor(() => Rows(accounts) == 4));
+				Assert.Equal(new[] { "Code", "Account", "Tradeboard" }, Tickers(accounts).Columns.Cast<DataColumn>().Select(c => c.ColumnName));
+				Assert.True(WaitFor(() => Messages(unknown, "Message( [2], 1, Unknown table NOSUCH)") == 1));
+				Assert.Equal(0, Tickers(unknown).Columns.Count);
+			}
+		}
+
+		[Fact]
+		public void ChosenCatalog_NamesTheColumns()
+		{
+			string catalog = Path.Combine(Path.GetTempPath(), "renamed-catalog.xml");
+			File.WriteAllText(catalog, File.ReadAllText("catalog.xml").Replace("display=\"Ticker\"", "display=\"Instrument\""));
+			using (TradingServer server = StartServer())
+			using (var form = new MainForm())
+			{
+				form.Show();
+				ChooseFile(form, "btnOpenCatalog", catalog);
+				Assert.Equal(catalog, Find<TextBox>(form, "tbCatalogPath").Text);
+				Find<TextBox>(form, "tbServerAddress").Text = "127.0.0.1";
+				Find<TextBox>(form, "tbPort").Text = server.Port.ToString();
+				Find<TextBox>(form, "tbPassword").Text = "secret";
+				Click(form, "btnConnect");
+				Assert.True(WaitFor(() => Rows(form) == 4));
+				Assert.Equal("Instrument", Tickers(form).Columns[1].ColumnName);
+			}
+			File.Delete(catalog);
+		}
+	}
+}
