@@ -104,11 +104,13 @@ namespace TestCOM.Tests
 			return form;
 		}
 
-		/// <summary>Sends a transaction from the grid's row and waits for the server's message about it.</summary>
-		static void Transaction(MainForm form, int row)
+		/// <summary>
+		/// Sends a transaction from the grid's current row, its first (Mono's read-only DataGrid keeps
+		/// it there), and waits for the server's message about it.
+		/// </summary>
+		static void Transaction(MainForm form)
 		{
 			int before = Messages(form, "Message( [2], 0, ");
-			Find<DataGrid>(form, "dgTickers").CurrentRowIndex = row;
 			Click(form, "btnTransaction");
 			Assert.True(WaitFor(() => Messages(form, "Message( [2], 0, ") == before + 1));
 			for (int i = 0; i < 20; i++)
@@ -127,6 +129,25 @@ namespace TestCOM.Tests
 				dialog.Controls.OfType<Button>().First(b => b.Text == "Open").PerformClick();
 			});
 			Click(form, button);
+		}
+
+		/// <summary>Places orders from another session, as another client program would.</summary>
+		static void OrdersFromAnotherSession(TradingServer server, params string[] tickers)
+		{
+			var session = (PelnoLin.SrvrSession)Microsoft.VisualBasic.Interaction.CreateObject("PelnoLin.SrvrSession", "");
+			session.ServerAddress = "127.0.0.1";
+			session.ServerPort = server.Port;
+			session.UserName = "trader";
+			session.Password = "trader";
+			session.Connect();
+			var transaction = (PelnoLin.Transaction)Microsoft.VisualBasic.Interaction.CreateObject("PelnoLin.Transaction", "");
+			transaction.Open(session, "ORDERS", PelnoLin.ETableType.tabNoneAddr);
+			foreach (string ticker in tickers)
+			{
+				var row = (PelnoLin.DataRow)Microsoft.VisualBasic.Interaction.CreateObject("PelnoLin.DataRow", "");
+				row["I_NAME"] = ticker;
+				transaction.Execute(row);
+			}
 		}
 
 		static void SetFilter(MainForm form, params string[] tickers)
@@ -189,6 +210,155 @@ namespace TestCOM.Tests
 				Assert.Equal("Instrument", Tickers(form).Columns[1].ColumnName);
 			}
 			File.Delete(catalog);
+		}
+
+		[Fact]
+		public void Crypto_StartsBeforeConnect_WithTheKeyFields()
+		{
+			using (TradingServer server = StartServer())
+			using (var keyed = new MainForm())
+			using (var keyless = new MainForm())
+			{
+				keyed.Show();
+				Find<CheckBox>(keyed, "checkBox1").Checked = true;
+				Assert.True(Find<TextBox>(keyed, "tbUserKey").Enabled);
+				Assert.True(Find<Button>(keyed, "btnKeyBase").Enabled);
+				keyless.Show();
+				Find<TextBox>(keyless, "tbUserKey").Text = "";
+				Find<CheckBox>(keyless, "checkBox1").Checked = true;
+				foreach (MainForm form in new[] { keyed, keyless })
+				{
+					Find<TextBox>(form, "tbServerAddress").Text = "127.0.0.1";
+					Find<TextBox>(form, "tbPort").Text = server.Port.ToString();
+					Find<TextBox>(form, "tbPassword").Text = "secret";
+					Click(form, "btnConnect");
+				}
+				Assert.True(WaitFor(() => Rows(keyed) == 4));
+				Assert.True(WaitFor(() => Messages(keyless, "Message( [2], 5, Crypto needs the node and remote names)") == 1));
+				Assert.Equal(0, Rows(keyless));
+			}
+		}
+
+		[Fact]
+		public void Updates_On_BringNewRows_AndOff_BringNone()
+		{
+			using (TradingServer server = StartServer())
+			using (MainForm form = ConnectWithUpdates(server))
+			{
+				Assert.Equal("Updates off", Find<Button>(form, "btnUpdates").Text);
+				Transaction(form);
+				Assert.Equal(5, Rows(form));
+				Click(form, "btnUpdates");
+				Transaction(form);
+				Assert.Equal(5, Rows(form));
+			}
+		}
+
+		[Fact]
+		public void Updates_FromAnotherSession_ModifyTheirRow()
+		{
+			using (TradingServer server = StartServer())
+			using (MainForm sender = Connect(server, "PORTFOLIO"))
+			using (MainForm watcher = Connect(server, "PORTFOLIO"))
+			{
+				Assert.True(WaitFor(() => Rows(sender) == 5 && Rows(watcher) == 5));
+				Click(watcher, "btnUpdates");
+				Transaction(sender);
+				Assert.True(WaitFor(() => "200000".Equals(Tickers(watcher).Rows[0]["Holding"])));
+				Assert.Equal(5, Rows(watcher));
+				Assert.Equal("100000", Tickers(sender).Rows[0]["Holding"]);
+			}
+		}
+
+		[Fact]
+		public void SetFilter_ListsTheTickers_AndLetsOnlyTheirUpdatesThrough()
+		{
+			using (TradingServer server = StartServer())
+			using (MainForm form = ConnectWithUpdates(server))
+			{
+				string[] listed = null;
+				Answer(form, dialog =>
+				{
+					var list = Find<CheckedListBox>(dialog, "clbTickers");
+					listed = list.Items.Cast<string>().ToArray();
+					list.SetItemChecked(list.Items.IndexOf("SBER"), true);
+					Click(dialog, "btnOK");
+				});
+				Click(form, "btSetFilter");
+				Assert.Equal(new[] { "GAZP", "SBER", "LKOH" }, listed);
+				OrdersFromAnotherSession(server, "GAZP", "SBER");
+				Assert.True(WaitFor(() => Rows(form) == 5));
+				Assert.Equal("SBER", Tickers(form).Rows[4]["Ticker"]);
+			}
+		}
+
+		[Fact]
+		public void SetFilter_Cancelled_OrRepeated_AddsOnlyNewChoices()
+		{
+			using (TradingServer server = StartServer())
+			using (MainForm form = ConnectWithUpdates(server))
+			{
+				SetFilter(form, "SBER");
+				bool[] checkedBefore = null;
+				Answer(form, dialog =>
+				{
+					var list = Find<CheckedListBox>(dialog, "clbTickers");
+					checkedBefore = list.Items.Cast<object>().Select((item, i) => list.GetItemChecked(i)).ToArray();
+					Click(dialog, "btnCancel");
+				});
+				Click(form, "btSetFilter");
+				Assert.Equal(new[] { false, true, false }, checkedBefore);
+				SetFilter(form, "GAZP");
+				OrdersFromAnotherSession(server, "LKOH", "GAZP");
+				Assert.True(WaitFor(() => Rows(form) == 5));
+				Assert.Equal("GAZP", Tickers(form).Rows[4]["Ticker"]);
+			}
+		}
+
+		[Fact]
+		public void ClearFilters_LetsEveryUpdateThrough()
+		{
+			using (TradingServer server = StartServer())
+			using (MainForm form = ConnectWithUpdates(server))
+			{
+				SetFilter(form, "SBER");
+				Click(form, "btClearFilters");
+				Transaction(form);
+				Assert.Equal(5, Rows(form));
+			}
+		}
+
+		[Fact]
+		public void Transaction_PlacesAnOrderFromTheCurrentRow()
+		{
+			using (TradingServer server = StartServer())
+			using (MainForm form = ConnectWithUpdates(server))
+			{
+				Transaction(form);
+				Transaction(form);
+				Assert.Equal(1, Messages(form, "Message( [2], 0, 5)"));
+				Assert.Equal(1, Messages(form, "Message( [2], 0, 6)"));
+				DataTable tickers = Tickers(form);
+				Assert.Equal(new object[] { "5", "GAZP", "C001", "B", "10", "151.20" }, tickers.Rows[4].ItemArray);
+				Assert.Equal(new object[] { "6", "GAZP", "C001", "B", "10", "151.20" }, tickers.Rows[5].ItemArray);
+			}
+		}
+
+		[Fact]
+		public void Disconnect_ClearsTheGrid_AndConnectWorksAgain()
+		{
+			using (TradingServer server = StartServer())
+			using (MainForm form = ConnectWithUpdates(server))
+			{
+				SetFilter(form, "SBER");
+				Click(form, "btnDisconnect");
+				Assert.Equal("Disconnected", Status(form));
+				Assert.Equal(0, Rows(form));
+				Assert.Equal("Updates on", Find<Button>(form, "btnUpdates").Text);
+				Click(form, "btnConnect");
+				Assert.True(WaitFor(() => Rows(form) == 4));
+				Assert.Equal("Table Opened", Status(form));
+			}
 		}
 	}
 }
