@@ -1,6 +1,6 @@
 Public Class MessageProCryptoTests
 
-    Private Function Connect(ByVal server As PelnoLinServer.TradingServer, ByVal crypto As Boolean, ByVal table As String, ByVal journal As String) As Global.MessageProCrypto.MessageProCrypto
+    Private Function Connect(ByVal server As PelnoLinServer.TradingServer, ByVal crypto As Boolean, ByVal table As String, ByVal journal As String, Optional ByVal userCertificate As String = "user-cert") As Global.MessageProCrypto.MessageProCrypto
         Dim form As New Global.MessageProCrypto.MessageProCrypto()
         form.Show()
         Find(Of TextBox)(form, "tbServer").Text = "127.0.0.1"
@@ -9,7 +9,7 @@ Public Class MessageProCryptoTests
         Find(Of TextBox)(form, "tbPassword").Text = "trader"
         Find(Of TextBox)(form, "tbTableName").Text = table
         Find(Of TextBox)(form, "tbJournal").Text = journal
-        Find(Of TextBox)(form, "tbUserCerID").Text = "user-cert"
+        Find(Of TextBox)(form, "tbUserCerID").Text = userCertificate
         Find(Of TextBox)(form, "tbServerCerID").Text = "server-cert"
         Find(Of CheckBox)(form, "cbCrypto").Checked = crypto
         Find(Of Button)(form, "btnConnect").PerformClick()
@@ -33,13 +33,7 @@ Public Class MessageProCryptoTests
 
     <Fact>
     Public Sub ConnectWithCrypto_AndNoCertificate_IsRefused()
-        Using server As PelnoLinServer.TradingServer = StartServer(), form As Form = New Global.MessageProCrypto.MessageProCrypto()
-            form.Show()
-            Find(Of TextBox)(form, "tbServer").Text = "127.0.0.1"
-            Find(Of TextBox)(form, "tbPort").Text = server.Port.ToString()
-            Find(Of TextBox)(form, "tbLogin").Text = "trader"
-            Find(Of TextBox)(form, "tbPassword").Text = "trader"
-            Find(Of Button)(form, "btnConnect").PerformClick()
+        Using server As PelnoLinServer.TradingServer = StartServer(), form As Global.MessageProCrypto.MessageProCrypto = Connect(server, True, "CLIENTS", "", "")
             Dim console As ListBox = Find(Of ListBox)(form, "lbConsole")
             Assert.True(WaitFor(Function() Logged(console, "Connection lost")))
             Assert.True(Logged(console, " StatusMessage( [5], 2, Crypto needs the node and remote names)"))

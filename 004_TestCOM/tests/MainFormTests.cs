@@ -106,18 +106,13 @@ namespace TestCOM.Tests
 
 		/// <summary>
 		/// Sends a transaction from the grid's current row, its first (Mono's read-only DataGrid keeps
-		/// it there), and waits for the server's message about it.
+		/// it there), and waits for the server's message about it, which comes after the row's update.
 		/// </summary>
 		static void Transaction(MainForm form)
 		{
 			int before = Messages(form, "Message( [2], 0, ");
 			Click(form, "btnTransaction");
 			Assert.True(WaitFor(() => Messages(form, "Message( [2], 0, ") == before + 1));
-			for (int i = 0; i < 20; i++)
-			{
-				Application.DoEvents();
-				Thread.Sleep(10);
-			}
 		}
 
 		/// <summary>Picks a file in the open-file dialog that the button shows, as a user types its path.</summary>
