@@ -83,10 +83,13 @@ namespace TestCOM.Tests
 			timer.Start();
 		}
 
-		static MainForm Connect(TradingServer server, string table)
+		/// <summary>Fills the connection settings and connects; before does what the user does first.</summary>
+		static MainForm Connect(TradingServer server, string table, Action<MainForm> before = null)
 		{
 			var form = new MainForm();
 			form.Show();
+			if (before != null)
+				before(form);
 			Find<TextBox>(form, "tbServerAddress").Text = "127.0.0.1";
 			Find<TextBox>(form, "tbPort").Text = server.Port.ToString();
 			Find<TextBox>(form, "tbPassword").Text = "secret";
@@ -192,15 +195,9 @@ namespace TestCOM.Tests
 			string catalog = Path.Combine(Path.GetTempPath(), "renamed-catalog.xml");
 			File.WriteAllText(catalog, File.ReadAllText("catalog.xml").Replace("display=\"Ticker\"", "display=\"Instrument\""));
 			using (TradingServer server = StartServer())
-			using (var form = new MainForm())
+			using (MainForm form = Connect(server, "ORDERS", f => ChooseFile(f, "btnOpenCatalog", catalog)))
 			{
-				form.Show();
-				ChooseFile(form, "btnOpenCatalog", catalog);
 				Assert.Equal(catalog, Find<TextBox>(form, "tbCatalogPath").Text);
-				Find<TextBox>(form, "tbServerAddress").Text = "127.0.0.1";
-				Find<TextBox>(form, "tbPort").Text = server.Port.ToString();
-				Find<TextBox>(form, "tbPassword").Text = "secret";
-				Click(form, "btnConnect");
 				Assert.True(WaitFor(() => Rows(form) == 4));
 				Assert.Equal("Instrument", Tickers(form).Columns[1].ColumnName);
 			}
@@ -211,23 +208,15 @@ namespace TestCOM.Tests
 		public void Crypto_StartsBeforeConnect_WithTheKeyFields()
 		{
 			using (TradingServer server = StartServer())
-			using (var keyed = new MainForm())
-			using (var keyless = new MainForm())
+			using (MainForm keyed = Connect(server, "ORDERS", f => Find<CheckBox>(f, "checkBox1").Checked = true))
+			using (MainForm keyless = Connect(server, "ORDERS", f =>
 			{
-				keyed.Show();
-				Find<CheckBox>(keyed, "checkBox1").Checked = true;
+				Find<TextBox>(f, "tbUserKey").Text = "";
+				Find<CheckBox>(f, "checkBox1").Checked = true;
+			}))
+			{
 				Assert.True(Find<TextBox>(keyed, "tbUserKey").Enabled);
 				Assert.True(Find<Button>(keyed, "btnKeyBase").Enabled);
-				keyless.Show();
-				Find<TextBox>(keyless, "tbUserKey").Text = "";
-				Find<CheckBox>(keyless, "checkBox1").Checked = true;
-				foreach (MainForm form in new[] { keyed, keyless })
-				{
-					Find<TextBox>(form, "tbServerAddress").Text = "127.0.0.1";
-					Find<TextBox>(form, "tbPort").Text = server.Port.ToString();
-					Find<TextBox>(form, "tbPassword").Text = "secret";
-					Click(form, "btnConnect");
-				}
 				Assert.True(WaitFor(() => Rows(keyed) == 4));
 				Assert.True(WaitFor(() => Messages(keyless, "Message( [2], 5, Crypto needs the node and remote names)") == 1));
 				Assert.Equal(0, Rows(keyless));
