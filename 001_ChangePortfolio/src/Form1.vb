@@ -112,9 +112,11 @@ Public Class Form1
         ' Selecting the last item keeps the newest log line in view.
         ListBox1.SelectedIndex = ListBox1.Items.Count - 1
         connresult = LoginResult
-        btnConnect.Enabled = False
-        btnDisconnect.Enabled = True
-        btnAccounts.Enabled = True
+        If LoginResult = 0 Then
+            btnConnect.Enabled = False
+            btnDisconnect.Enabled = True
+            btnAccounts.Enabled = True
+        End If
     End Sub
 
     'Обработка сообщений от сервера

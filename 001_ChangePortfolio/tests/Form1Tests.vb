@@ -49,6 +49,13 @@ Public Class Form1Tests
             Assert.Equal(0, Find(Of DataGridView)(form, "dgClients").RowCount)
             Assert.True(Find(Of Button)(form, "btnConnect").Enabled)
             Assert.False(Find(Of Button)(form, "btnAccounts").Enabled)
+            ' Trying again, Accounts stays off even between the refused login and the lost connection.
+            Dim accounts As Button = Find(Of Button)(form, "btnAccounts")
+            Dim enabledOnce As Boolean = False
+            AddHandler accounts.EnabledChanged, Sub() enabledOnce = enabledOnce OrElse accounts.Enabled
+            Find(Of Button)(form, "btnConnect").PerformClick()
+            Assert.True(WaitFor(Function() log.Items.Cast(Of Object)().Count(Function(item) item.ToString() = "Connection lost") = 2))
+            Assert.False(enabledOnce)
         End Using
     End Sub
 

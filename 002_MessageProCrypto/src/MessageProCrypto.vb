@@ -97,8 +97,10 @@ Public Class MessageProCrypto
         ' Selecting the last item scrolls the log to the newest line.
         lbConsole.SelectedIndex = lbConsole.Items.Count - 1
         connresult = LoginResult
-        btnConnect.Enabled = False
-        btnDisconnect.Enabled = True
+        If LoginResult = 0 Then
+            btnConnect.Enabled = False
+            btnDisconnect.Enabled = True
+        End If
     End Sub
 
 

@@ -39,6 +39,13 @@ Public Class MessageProCryptoTests
             Assert.True(Logged(console, " StatusMessage( [5], 2, Crypto needs the node and remote names)"))
             Assert.True(Logged(console, "Login with result 2"))
             Assert.Equal(0, Find(Of DataGridView)(form, "dgTable").ColumnCount)
+            ' Trying again, Disconnect stays off even between the refused login and the lost connection.
+            Dim disconnect As Button = Find(Of Button)(form, "btnDisconnect")
+            Dim enabledOnce As Boolean = False
+            AddHandler disconnect.EnabledChanged, Sub() enabledOnce = enabledOnce OrElse disconnect.Enabled
+            Find(Of Button)(form, "btnConnect").PerformClick()
+            Assert.True(WaitFor(Function() console.Items.Cast(Of Object)().Count(Function(item) item.ToString() = "Connection lost") = 2))
+            Assert.False(enabledOnce)
         End Using
     End Sub
 

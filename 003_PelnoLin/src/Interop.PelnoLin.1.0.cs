@@ -486,7 +486,8 @@ namespace PelnoLin
 
     /// <summary>
     /// Bridges the session's COM connection point to .NET event handlers. Each subscribed handler
-    /// is wrapped in a sink helper that stays advised until the same handler is removed.
+    /// is wrapped in a sink helper that stays advised until the same handler is removed or the
+    /// provider is disposed.
     /// </summary>
     internal sealed partial class _ISrvrSessionEvents_EventProvider : _ISrvrSessionEvents_Event, IDisposable
     {
@@ -751,6 +752,30 @@ namespace PelnoLin
             // InvalidCastException if it has none. Nothing is looked up until the first handler is
             // added.
             m_ConnectionPointContainer = (System.Runtime.InteropServices.ComTypes.IConnectionPointContainer)connectionPointContainer;
+        }
+
+        /// <summary>
+        /// Unadvises every helper still in the list and releases the connection point. Dispose runs
+        /// it too; a failing COM call is ignored, as the provider is going away.
+        /// </summary>
+        ~_ISrvrSessionEvents_EventProvider()
+        {
+            try
+            {
+                if (m_ConnectionPoint != null)
+                {
+                    for (int i = 0; i < m_aEventSinkHelpers.Count; i++)
+                    {
+                        m_ConnectionPoint.Unadvise(((_ISrvrSessionEvents_SinkHelper)m_aEventSinkHelpers[i]).m_dwCookie);
+                    }
+                    Marshal.ReleaseComObject(m_ConnectionPoint);
+                    m_ConnectionPoint = null;
+                    m_aEventSinkHelpers = null;
+                }
+            }
+            catch (Exception)
+            {
+            }
         }
 
         public void Dispose()

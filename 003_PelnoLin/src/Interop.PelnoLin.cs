@@ -143,6 +143,30 @@ namespace PelnoLin
             m_ConnectionPointContainer = (IConnectionPointContainer)container;
         }
 
+        /// <summary>
+        /// Unadvises every sink still in the list and releases the connection point. Dispose runs
+        /// it too; a failing COM call is ignored, as the provider is going away.
+        /// </summary>
+        ~_ITransactionEvents_EventProvider()
+        {
+            try
+            {
+                if (m_ConnectionPoint != null)
+                {
+                    for (int aIndex = 0; aIndex < m_aEventSinkHelpers.Count; aIndex++)
+                    {
+                        m_ConnectionPoint.Unadvise(((_ITransactionEvents_SinkHelper)m_aEventSinkHelpers[aIndex]).m_dwCookie);
+                    }
+                    Marshal.ReleaseComObject(m_ConnectionPoint);
+                    m_ConnectionPoint = null;
+                    m_aEventSinkHelpers = null;
+                }
+            }
+            catch (Exception)
+            {
+            }
+        }
+
         public void Dispose()
         {
             // C# cannot call Finalize directly, so the finalizer runs through reflection. The
@@ -663,6 +687,30 @@ namespace PelnoLin
         public _ITableEvents_EventProvider(Object container)
         {
             m_ConnectionPointContainer = (IConnectionPointContainer)container;
+        }
+
+        /// <summary>
+        /// Unadvises every sink still in the list and releases the connection point. Dispose runs
+        /// it too; a failing COM call is ignored, as the provider is going away.
+        /// </summary>
+        ~_ITableEvents_EventProvider()
+        {
+            try
+            {
+                if (m_ConnectionPoint != null)
+                {
+                    for (int aIndex = 0; aIndex < m_aEventSinkHelpers.Count; aIndex++)
+                    {
+                        m_ConnectionPoint.Unadvise(((_ITableEvents_SinkHelper)m_aEventSinkHelpers[aIndex]).m_dwCookie);
+                    }
+                    Marshal.ReleaseComObject(m_ConnectionPoint);
+                    m_ConnectionPoint = null;
+                    m_aEventSinkHelpers = null;
+                }
+            }
+            catch (Exception)
+            {
+            }
         }
 
         public void Dispose()

@@ -106,6 +106,24 @@ namespace PelnoLin.Tests
 		}
 
 		[Fact]
+		public void Dispose_UnadvisesEverySink()
+		{
+			var session = new Container<_ISrvrSessionEvents, _ISrvrSessionEvents_Event>();
+			session.Events.OnLogin += Login;
+			session.Events.OnConnectionLost += Lost;
+			var table = new Container<_ITableEvents, _ITableEvents_Event>();
+			table.Events.OnModify += (row, name) => raised.Add("modify");
+			var transaction = new Container<_ITransactionEvents, _ITransactionEvents_Event>();
+			transaction.Events.OnClose += () => raised.Add("close");
+			((IDisposable)session.Events).Dispose();
+			((IDisposable)table.Events).Dispose();
+			((IDisposable)transaction.Events).Dispose();
+			Assert.Empty(session.Sinks);
+			Assert.Empty(table.Sinks);
+			Assert.Empty(transaction.Sinks);
+		}
+
+		[Fact]
 		public void RemovingAHandlerNeverAdded_ChangesNothing()
 		{
 			var session = new Container<_ISrvrSessionEvents, _ISrvrSessionEvents_Event>();

@@ -559,11 +559,17 @@ namespace TestCOM
 		}
 
 		/// <summary>
-		/// Runs after login. It opens the table named in the text box, requests its data and builds
-		/// an empty grid with one column per structure field.
+		/// Runs after login. A refused login only shows its result. Otherwise it opens the table
+		/// named in the text box, requests its data and builds an empty grid with one column per
+		/// structure field.
 		/// </summary>
 		private void SrvrSession_OnLogin(int LoginResult)
 		{
+			if (LoginResult != 0)
+			{
+				lblConnectionStatuseMsg.Text = "Login failed: " + LoginResult.ToString();
+				return;
+			}
 
 			Connected = true;
 			connectionsNum++;

@@ -176,6 +176,20 @@ namespace TestCOM.Tests
 		}
 
 		[Fact]
+		public void Connect_WithWrongPassword_ShowsTheRefusal_AndConnectWorksAgain()
+		{
+			using (TradingServer server = StartServer())
+			using (MainForm form = Connect(server, "ORDERS", f => Find<TextBox>(f, "tbLoginName").Text = "trader"))
+			{
+				Assert.True(WaitFor(() => Status(form) == "Login failed: 1"));
+				Assert.Equal(-1, Rows(form));
+				Find<TextBox>(form, "tbPassword").Text = "trader";
+				Click(form, "btnConnect");
+				Assert.True(WaitFor(() => Rows(form) == 4));
+			}
+		}
+
+		[Fact]
 		public void AnotherTable_IsRead_AndAnUnknownOneIsRefused()
 		{
 			using (TradingServer server = StartServer())
@@ -219,7 +233,7 @@ namespace TestCOM.Tests
 				Assert.True(Find<Button>(keyed, "btnKeyBase").Enabled);
 				Assert.True(WaitFor(() => Rows(keyed) == 4));
 				Assert.True(WaitFor(() => Messages(keyless, "Message( [2], 5, Crypto needs the node and remote names)") == 1));
-				Assert.Equal(0, Rows(keyless));
+				Assert.True(WaitFor(() => Status(keyless) == "Login failed: 2"));
 			}
 		}
 
