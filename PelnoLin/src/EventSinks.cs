@@ -65,11 +65,11 @@ namespace PelnoLin
         private void Init()
         {
             IConnectionPoint aPoint = null;
-            Guid tmpGuid = new System.Guid(new byte[] { 0x96, 0x4f, 0x45, 0xa3, 0xc, 0xc, 0x9b, 0x4b, 0xb8, 0x7f, 0xfd, 0x6c, 0x46, 0xe1, 0x86, 0x97 });
+            Guid aEventsGuid = new Guid(new byte[] { 0x96, 0x4f, 0x45, 0xa3, 0xc, 0xc, 0x9b, 0x4b, 0xb8, 0x7f, 0xfd, 0x6c, 0x46, 0xe1, 0x86, 0x97 });
             // Asks the container for the connection point that fires this event interface,
             // identified by the GUID above.
-            m_ConnectionPointContainer.FindConnectionPoint(ref tmpGuid, out aPoint);
-            m_ConnectionPoint = (IConnectionPoint)aPoint;
+            m_ConnectionPointContainer.FindConnectionPoint(ref aEventsGuid, out aPoint);
+            m_ConnectionPoint = aPoint;
             // A fresh list goes with each newly obtained connection point, so both fields always
             // start out together.
             m_aEventSinkHelpers = new System.Collections.ArrayList();
@@ -90,10 +90,8 @@ namespace PelnoLin
                 // Each call advises a new sink, even for a handler already subscribed. Subscribing
                 // twice therefore raises the handler twice.
                 _ITransactionEvents_SinkHelper aSinkHelper = new _ITransactionEvents_SinkHelper();
-                int aCookie = 0;
                 // If Advise throws, the sink never reaches the list and no cookie is kept.
-                m_ConnectionPoint.Advise(aSinkHelper, out aCookie);
-                aSinkHelper.m_dwCookie = aCookie;
+                m_ConnectionPoint.Advise(aSinkHelper, out aSinkHelper.m_dwCookie);
                 // The handler is set after Advise, so an event fired in between reaches a sink
                 // with no handler and is ignored.
                 aSinkHelper.m_OnCloseDelegate = handler;
@@ -118,7 +116,7 @@ namespace PelnoLin
                         // Delegates compare by target and method, so an equal delegate instance
                         // works, not only the same reference. The first match is removed, which
                         // undoes one add; a handler that was never added changes nothing.
-                        if (aSinkHelper.m_OnCloseDelegate != null && aSinkHelper.m_OnCloseDelegate.Equals(handler) == true)
+                        if (aSinkHelper.m_OnCloseDelegate != null && aSinkHelper.m_OnCloseDelegate.Equals(handler))
                         {
                             m_aEventSinkHelpers.RemoveAt(aIndex);
                             m_ConnectionPoint.Unadvise(aSinkHelper.m_dwCookie);
@@ -203,7 +201,7 @@ namespace PelnoLin
         {
         }
 
-        public void OnData(int Recid, object Data, string Table)
+        public void OnData(int Code, object Data, string Table)
         {
             // Each table event method copies its delegate to a local and returns when it is null.
             // That is how a sink advised for one event drops all the others.
@@ -214,11 +212,11 @@ namespace PelnoLin
             }
             else
             {
-                onDataDelegate(Recid, Data, Table);
+                onDataDelegate(Code, Data, Table);
             }
         }
 
-        public void OnDataComplete(int Recid, string Table)
+        public void OnDataComplete(int Code, string Table)
         {
             _ITableEvents_OnDataCompleteEventHandler onDataCompleteDelegate = m_OnDataCompleteDelegate;
             if (onDataCompleteDelegate == null)
@@ -227,7 +225,7 @@ namespace PelnoLin
             }
             else
             {
-                onDataCompleteDelegate(Recid, Table);
+                onDataCompleteDelegate(Code, Table);
             }
         }
 
@@ -296,7 +294,7 @@ namespace PelnoLin
             }
         }
 
-        public void OnPartInsert(object PartRec, string Key)
+        public void OnPartInsert(object PartRec, string Table)
         {
             _ITableEvents_OnPartInsertEventHandler onPartInsertDelegate = m_OnPartInsertDelegate;
             if (onPartInsertDelegate == null)
@@ -305,7 +303,7 @@ namespace PelnoLin
             }
             else
             {
-                onPartInsertDelegate(PartRec, Key);
+                onPartInsertDelegate(PartRec, Table);
             }
         }
     }
@@ -326,9 +324,9 @@ namespace PelnoLin
         private void Init()
         {
             IConnectionPoint aPoint = null;
-            Guid tmpGuid = new System.Guid(new byte[] { 0xa4, 0x12, 0x7f, 0xe2, 0xbf, 0xe9, 0x7f, 0x4c, 0x8a, 0x12, 0xb, 0xac, 0xd6, 0xf9, 0x1b, 0x5f });
-            m_ConnectionPointContainer.FindConnectionPoint(ref tmpGuid, out aPoint);
-            m_ConnectionPoint = (IConnectionPoint)aPoint;
+            Guid aEventsGuid = new Guid(new byte[] { 0xa4, 0x12, 0x7f, 0xe2, 0xbf, 0xe9, 0x7f, 0x4c, 0x8a, 0x12, 0xb, 0xac, 0xd6, 0xf9, 0x1b, 0x5f });
+            m_ConnectionPointContainer.FindConnectionPoint(ref aEventsGuid, out aPoint);
+            m_ConnectionPoint = aPoint;
             m_aEventSinkHelpers = new System.Collections.ArrayList();
         }
 
@@ -345,9 +343,7 @@ namespace PelnoLin
                     Init();
                 }
                 _ITableEvents_SinkHelper aSinkHelper = new _ITableEvents_SinkHelper();
-                int aCookie = 0;
-                m_ConnectionPoint.Advise(aSinkHelper, out aCookie);
-                aSinkHelper.m_dwCookie = aCookie;
+                m_ConnectionPoint.Advise(aSinkHelper, out aSinkHelper.m_dwCookie);
                 aSinkHelper.m_OnDataDelegate = handler;
                 m_aEventSinkHelpers.Add(aSinkHelper);
             }
@@ -368,7 +364,7 @@ namespace PelnoLin
                     for (int aIndex = 0; aIndex < aCount; aIndex++)
                     {
                         _ITableEvents_SinkHelper aSinkHelper = (_ITableEvents_SinkHelper)m_aEventSinkHelpers[aIndex];
-                        if (aSinkHelper.m_OnDataDelegate != null && aSinkHelper.m_OnDataDelegate.Equals(handler) == true)
+                        if (aSinkHelper.m_OnDataDelegate != null && aSinkHelper.m_OnDataDelegate.Equals(handler))
                         {
                             m_aEventSinkHelpers.RemoveAt(aIndex);
                             m_ConnectionPoint.Unadvise(aSinkHelper.m_dwCookie);
@@ -396,9 +392,7 @@ namespace PelnoLin
                     Init();
                 }
                 _ITableEvents_SinkHelper aSinkHelper = new _ITableEvents_SinkHelper();
-                int aCookie = 0;
-                m_ConnectionPoint.Advise(aSinkHelper, out aCookie);
-                aSinkHelper.m_dwCookie = aCookie;
+                m_ConnectionPoint.Advise(aSinkHelper, out aSinkHelper.m_dwCookie);
                 aSinkHelper.m_OnDataCompleteDelegate = handler;
                 m_aEventSinkHelpers.Add(aSinkHelper);
             }
@@ -414,7 +408,7 @@ namespace PelnoLin
                     for (int aIndex = 0; aIndex < aCount; aIndex++)
                     {
                         _ITableEvents_SinkHelper aSinkHelper = (_ITableEvents_SinkHelper)m_aEventSinkHelpers[aIndex];
-                        if (aSinkHelper.m_OnDataCompleteDelegate != null && aSinkHelper.m_OnDataCompleteDelegate.Equals(handler) == true)
+                        if (aSinkHelper.m_OnDataCompleteDelegate != null && aSinkHelper.m_OnDataCompleteDelegate.Equals(handler))
                         {
                             m_aEventSinkHelpers.RemoveAt(aIndex);
                             m_ConnectionPoint.Unadvise(aSinkHelper.m_dwCookie);
@@ -438,9 +432,7 @@ namespace PelnoLin
                     Init();
                 }
                 _ITableEvents_SinkHelper aSinkHelper = new _ITableEvents_SinkHelper();
-                int aCookie = 0;
-                m_ConnectionPoint.Advise(aSinkHelper, out aCookie);
-                aSinkHelper.m_dwCookie = aCookie;
+                m_ConnectionPoint.Advise(aSinkHelper, out aSinkHelper.m_dwCookie);
                 aSinkHelper.m_OnClearDelegate = handler;
                 m_aEventSinkHelpers.Add(aSinkHelper);
             }
@@ -456,7 +448,7 @@ namespace PelnoLin
                     for (int aIndex = 0; aIndex < aCount; aIndex++)
                     {
                         _ITableEvents_SinkHelper aSinkHelper = (_ITableEvents_SinkHelper)m_aEventSinkHelpers[aIndex];
-                        if (aSinkHelper.m_OnClearDelegate != null && aSinkHelper.m_OnClearDelegate.Equals(handler) == true)
+                        if (aSinkHelper.m_OnClearDelegate != null && aSinkHelper.m_OnClearDelegate.Equals(handler))
                         {
                             m_aEventSinkHelpers.RemoveAt(aIndex);
                             m_ConnectionPoint.Unadvise(aSinkHelper.m_dwCookie);
@@ -480,9 +472,7 @@ namespace PelnoLin
                     Init();
                 }
                 _ITableEvents_SinkHelper aSinkHelper = new _ITableEvents_SinkHelper();
-                int aCookie = 0;
-                m_ConnectionPoint.Advise(aSinkHelper, out aCookie);
-                aSinkHelper.m_dwCookie = aCookie;
+                m_ConnectionPoint.Advise(aSinkHelper, out aSinkHelper.m_dwCookie);
                 aSinkHelper.m_OnCloseDelegate = handler;
                 m_aEventSinkHelpers.Add(aSinkHelper);
             }
@@ -498,7 +488,7 @@ namespace PelnoLin
                     for (int aIndex = 0; aIndex < aCount; aIndex++)
                     {
                         _ITableEvents_SinkHelper aSinkHelper = (_ITableEvents_SinkHelper)m_aEventSinkHelpers[aIndex];
-                        if (aSinkHelper.m_OnCloseDelegate != null && aSinkHelper.m_OnCloseDelegate.Equals(handler) == true)
+                        if (aSinkHelper.m_OnCloseDelegate != null && aSinkHelper.m_OnCloseDelegate.Equals(handler))
                         {
                             m_aEventSinkHelpers.RemoveAt(aIndex);
                             m_ConnectionPoint.Unadvise(aSinkHelper.m_dwCookie);
@@ -522,9 +512,7 @@ namespace PelnoLin
                     Init();
                 }
                 _ITableEvents_SinkHelper aSinkHelper = new _ITableEvents_SinkHelper();
-                int aCookie = 0;
-                m_ConnectionPoint.Advise(aSinkHelper, out aCookie);
-                aSinkHelper.m_dwCookie = aCookie;
+                m_ConnectionPoint.Advise(aSinkHelper, out aSinkHelper.m_dwCookie);
                 aSinkHelper.m_OnInsertDelegate = handler;
                 m_aEventSinkHelpers.Add(aSinkHelper);
             }
@@ -540,7 +528,7 @@ namespace PelnoLin
                     for (int aIndex = 0; aIndex < aCount; aIndex++)
                     {
                         _ITableEvents_SinkHelper aSinkHelper = (_ITableEvents_SinkHelper)m_aEventSinkHelpers[aIndex];
-                        if (aSinkHelper.m_OnInsertDelegate != null && aSinkHelper.m_OnInsertDelegate.Equals(handler) == true)
+                        if (aSinkHelper.m_OnInsertDelegate != null && aSinkHelper.m_OnInsertDelegate.Equals(handler))
                         {
                             m_aEventSinkHelpers.RemoveAt(aIndex);
                             m_ConnectionPoint.Unadvise(aSinkHelper.m_dwCookie);
@@ -564,9 +552,7 @@ namespace PelnoLin
                     Init();
                 }
                 _ITableEvents_SinkHelper aSinkHelper = new _ITableEvents_SinkHelper();
-                int aCookie = 0;
-                m_ConnectionPoint.Advise(aSinkHelper, out aCookie);
-                aSinkHelper.m_dwCookie = aCookie;
+                m_ConnectionPoint.Advise(aSinkHelper, out aSinkHelper.m_dwCookie);
                 aSinkHelper.m_OnModifyDelegate = handler;
                 m_aEventSinkHelpers.Add(aSinkHelper);
             }
@@ -582,7 +568,7 @@ namespace PelnoLin
                     for (int aIndex = 0; aIndex < aCount; aIndex++)
                     {
                         _ITableEvents_SinkHelper aSinkHelper = (_ITableEvents_SinkHelper)m_aEventSinkHelpers[aIndex];
-                        if (aSinkHelper.m_OnModifyDelegate != null && aSinkHelper.m_OnModifyDelegate.Equals(handler) == true)
+                        if (aSinkHelper.m_OnModifyDelegate != null && aSinkHelper.m_OnModifyDelegate.Equals(handler))
                         {
                             m_aEventSinkHelpers.RemoveAt(aIndex);
                             m_ConnectionPoint.Unadvise(aSinkHelper.m_dwCookie);
@@ -606,9 +592,7 @@ namespace PelnoLin
                     Init();
                 }
                 _ITableEvents_SinkHelper aSinkHelper = new _ITableEvents_SinkHelper();
-                int aCookie = 0;
-                m_ConnectionPoint.Advise(aSinkHelper, out aCookie);
-                aSinkHelper.m_dwCookie = aCookie;
+                m_ConnectionPoint.Advise(aSinkHelper, out aSinkHelper.m_dwCookie);
                 aSinkHelper.m_OnDeleteDelegate = handler;
                 m_aEventSinkHelpers.Add(aSinkHelper);
             }
@@ -624,7 +608,7 @@ namespace PelnoLin
                     for (int aIndex = 0; aIndex < aCount; aIndex++)
                     {
                         _ITableEvents_SinkHelper aSinkHelper = (_ITableEvents_SinkHelper)m_aEventSinkHelpers[aIndex];
-                        if (aSinkHelper.m_OnDeleteDelegate != null && aSinkHelper.m_OnDeleteDelegate.Equals(handler) == true)
+                        if (aSinkHelper.m_OnDeleteDelegate != null && aSinkHelper.m_OnDeleteDelegate.Equals(handler))
                         {
                             m_aEventSinkHelpers.RemoveAt(aIndex);
                             m_ConnectionPoint.Unadvise(aSinkHelper.m_dwCookie);
@@ -648,9 +632,7 @@ namespace PelnoLin
                     Init();
                 }
                 _ITableEvents_SinkHelper aSinkHelper = new _ITableEvents_SinkHelper();
-                int aCookie = 0;
-                m_ConnectionPoint.Advise(aSinkHelper, out aCookie);
-                aSinkHelper.m_dwCookie = aCookie;
+                m_ConnectionPoint.Advise(aSinkHelper, out aSinkHelper.m_dwCookie);
                 aSinkHelper.m_OnPartInsertDelegate = handler;
                 m_aEventSinkHelpers.Add(aSinkHelper);
             }
@@ -666,7 +648,7 @@ namespace PelnoLin
                     for (int aIndex = 0; aIndex < aCount; aIndex++)
                     {
                         _ITableEvents_SinkHelper aSinkHelper = (_ITableEvents_SinkHelper)m_aEventSinkHelpers[aIndex];
-                        if (aSinkHelper.m_OnPartInsertDelegate != null && aSinkHelper.m_OnPartInsertDelegate.Equals(handler) == true)
+                        if (aSinkHelper.m_OnPartInsertDelegate != null && aSinkHelper.m_OnPartInsertDelegate.Equals(handler))
                         {
                             m_aEventSinkHelpers.RemoveAt(aIndex);
                             m_ConnectionPoint.Unadvise(aSinkHelper.m_dwCookie);
@@ -743,7 +725,7 @@ namespace PelnoLin
         {
         }
 
-        public void OnLogin(int userId)
+        public void OnLogin(int LoginResult)
         {
             // The delegate is copied to a local before the null check. A sink made for another
             // session event leaves this field null and ignores the login.
@@ -754,7 +736,7 @@ namespace PelnoLin
             }
             else
             {
-                onLoginDelegate(userId);
+                onLoginDelegate(LoginResult);
             }
         }
 

@@ -29,7 +29,7 @@ namespace PelnoLin
     /// Creating this class with new activates the COM object named by its Guid. Every method is
     /// implemented by the runtime, which forwards the call to that object.
     /// </summary>
-    [TypeLibType((short)2)]
+    [TypeLibType(TypeLibTypeFlags.FCanCreate)]
     [Guid("919CE250-70B0-40E4-8D5D-E0E5D253FE7F")]
     [ClassInterface(ClassInterfaceType.None)]
     [ComImport]
@@ -99,7 +99,7 @@ namespace PelnoLin
     {
     }
 
-    [TypeLibType((short)2)]
+    [TypeLibType(TypeLibTypeFlags.FCanCreate)]
     [Guid("626D757F-009E-483B-AFDF-28D6793DB03E")]
     [ClassInterface(ClassInterfaceType.None)]
     [ComImport]
@@ -123,7 +123,7 @@ namespace PelnoLin
     /// Item is the default member, so a caller reads and writes a field by its name or by its
     /// index in the table's structure.
     /// </summary>
-    [TypeLibType(4288)]
+    [TypeLibType(TypeLibTypeFlags.FDual | TypeLibTypeFlags.FNonExtensible | TypeLibTypeFlags.FDispatchable)]
     [Guid("6E0F5A3B-2C8D-4B1A-8F7E-1D2C3B4A5968")]
     [ComImport]
     public interface IDataRow
@@ -132,7 +132,7 @@ namespace PelnoLin
         object this[[In, MarshalAs(UnmanagedType.Struct)] object Index] { [DispId(0), MethodImpl(MethodImplOptions.InternalCall, MethodCodeType = MethodCodeType.Runtime)] [return: MarshalAs(UnmanagedType.Struct)] get; [DispId(0), MethodImpl(MethodImplOptions.InternalCall, MethodCodeType = MethodCodeType.Runtime)] [param: MarshalAs(UnmanagedType.Struct)] set; }
     }
 
-    [TypeLibType(4288)]
+    [TypeLibType(TypeLibTypeFlags.FDual | TypeLibTypeFlags.FNonExtensible | TypeLibTypeFlags.FDispatchable)]
     [Guid("28A6B3D1-E795-4E0E-A1A5-D28217E510C1")]
     [ComImport]
     public interface IDataRowSet
@@ -145,7 +145,7 @@ namespace PelnoLin
         object GetRow([In] int Index);
     }
 
-    [TypeLibType(4288)]
+    [TypeLibType(TypeLibTypeFlags.FDual | TypeLibTypeFlags.FNonExtensible | TypeLibTypeFlags.FDispatchable)]
     [Guid("E57A25C6-9F96-45AB-8638-47DDC7BB5C35")]
     [ComImport]
     public interface IFilter
@@ -160,7 +160,7 @@ namespace PelnoLin
         object Structure { [DispId(3), MethodImpl(MethodImplOptions.InternalCall, MethodCodeType = MethodCodeType.Runtime)] [return: MarshalAs(UnmanagedType.IDispatch)] get; [DispId(3), MethodImpl(MethodImplOptions.InternalCall, MethodCodeType = MethodCodeType.Runtime)] [param: MarshalAs(UnmanagedType.IDispatch)] set; }
     }
 
-    [TypeLibType(4288)]
+    [TypeLibType(TypeLibTypeFlags.FDual | TypeLibTypeFlags.FNonExtensible | TypeLibTypeFlags.FDispatchable)]
     [Guid("932B092F-4182-40EA-B2C8-314032B8B2A1")]
     [ComImport]
     public interface IMessage
@@ -184,7 +184,7 @@ namespace PelnoLin
         int Command();
     }
 
-    [TypeLibType(4288)]
+    [TypeLibType(TypeLibTypeFlags.FDual | TypeLibTypeFlags.FNonExtensible | TypeLibTypeFlags.FDispatchable)]
     [Guid("5194DAD8-D42B-49E6-9065-E576C66E34E2")]
     [ComImport]
     public interface ISrvrSession
@@ -222,7 +222,7 @@ namespace PelnoLin
     /// <summary>
     /// Message is the server's Message object that the status refers to, passed as an IDispatch.
     /// </summary>
-    [TypeLibType(4288)]
+    [TypeLibType(TypeLibTypeFlags.FDual | TypeLibTypeFlags.FNonExtensible | TypeLibTypeFlags.FDispatchable)]
     [Guid("3F8A1B2C-7D4E-4A5F-B6C7-D8E9F0A1B2C3")]
     [ComImport]
     public interface IStatusMessage
@@ -237,7 +237,7 @@ namespace PelnoLin
         object Message { [DispId(4), MethodImpl(MethodImplOptions.InternalCall, MethodCodeType = MethodCodeType.Runtime)] [return: MarshalAs(UnmanagedType.IDispatch)] get; }
     }
 
-    [TypeLibType(4288)]
+    [TypeLibType(TypeLibTypeFlags.FDual | TypeLibTypeFlags.FNonExtensible | TypeLibTypeFlags.FDispatchable)]
     [Guid("2672FE7C-E1E2-432B-A0C3-9EDCA53DFC29")]
     [ComImport]
     public interface IStructure
@@ -266,7 +266,7 @@ namespace PelnoLin
     /// Interop does not place inherited members in a derived interface's vtable. The base members
     /// are therefore declared again here, and their order and DispIds must stay as they are.
     /// </summary>
-    [TypeLibType(4288)]
+    [TypeLibType(TypeLibTypeFlags.FDual | TypeLibTypeFlags.FNonExtensible | TypeLibTypeFlags.FDispatchable)]
     [Guid("1361B71C-8791-4C97-A528-77A09DC89959")]
     [ComImport]
     public interface IStructure2 : IStructure
@@ -306,7 +306,7 @@ namespace PelnoLin
     /// Declaration order sets the vtable slots and each DispId must match the type library.
     /// Reordering or inserting members makes calls land on the wrong method.
     /// </summary>
-    [TypeLibType(4288)]
+    [TypeLibType(TypeLibTypeFlags.FDual | TypeLibTypeFlags.FNonExtensible | TypeLibTypeFlags.FDispatchable)]
     [Guid("817A4470-30C6-40B2-8B1E-0C6C0E31FB55")]
     [ComImport]
     public interface ITable
@@ -368,7 +368,7 @@ namespace PelnoLin
         void ClearRetrieveUpdateFields();
     }
 
-    [TypeLibType(4288)]
+    [TypeLibType(TypeLibTypeFlags.FDual | TypeLibTypeFlags.FNonExtensible | TypeLibTypeFlags.FDispatchable)]
     [Guid("BC7CC7EC-D9D1-4271-8B31-F99BE3C5A9F0")]
     [ComImport]
     public interface ITransaction
@@ -388,7 +388,7 @@ namespace PelnoLin
     {
     }
 
-    [TypeLibType(2)]
+    [TypeLibType(TypeLibTypeFlags.FCanCreate)]
     [Guid("B01E956E-EC4D-470A-B717-B1FE6F892921")]
     [ClassInterface(ClassInterfaceType.None)]
     [ComImport]
@@ -420,7 +420,7 @@ namespace PelnoLin
     /// The source interface names form a null-separated list ended by a double null. Through them
     /// the runtime ties the events of the event interface to this class.
     /// </summary>
-    [TypeLibType(2)]
+    [TypeLibType(TypeLibTypeFlags.FCanCreate)]
     [ComSourceInterfaces("PelnoLin._ISrvrSessionEvents\0\0")]
     [Guid("727BB9ED-54D2-40A7-A6B1-A94ED206FC41")]
     [ClassInterface(ClassInterfaceType.None)]
@@ -503,15 +503,15 @@ namespace PelnoLin
         /// </summary>
         private void Init()
         {
-            System.Runtime.InteropServices.ComTypes.IConnectionPoint tmp = null;
+            System.Runtime.InteropServices.ComTypes.IConnectionPoint connectionPoint = null;
             // Identifies the outgoing interface to look up in the container, so these bytes must
             // match the source interface that the session object fires events on. Any other value
             // finds no connection point.
-            Guid tmp2 = new Guid(new byte[] { 162, 31, 206, 148, 241, 195, 212, 65, 164, 31, 65, 117, 57, 169, 84, 153 });
+            Guid eventsGuid = new Guid(new byte[] { 162, 31, 206, 148, 241, 195, 212, 65, 164, 31, 65, 117, 57, 169, 84, 153 });
             // If the lookup fails it throws before the assignment. m_ConnectionPoint then stays
             // null and the list is never created, so the next add runs Init again.
-            m_ConnectionPointContainer.FindConnectionPoint(ref tmp2, out tmp);
-            m_ConnectionPoint = tmp;
+            m_ConnectionPointContainer.FindConnectionPoint(ref eventsGuid, out connectionPoint);
+            m_ConnectionPoint = connectionPoint;
             // The list is created only here and cleared together with m_ConnectionPoint, so it is
             // non-null exactly when a connection point is held.
             m_aEventSinkHelpers = new System.Collections.ArrayList();
@@ -530,14 +530,14 @@ namespace PelnoLin
                 {
                     this.Init();
                 }
-                _ISrvrSessionEvents_SinkHelper _ISrvrSessionEvents_SinkHelper = new _ISrvrSessionEvents_SinkHelper();
+                _ISrvrSessionEvents_SinkHelper sinkHelper = new _ISrvrSessionEvents_SinkHelper();
                 // Every add makes its own helper and its own Advise, so each handler has a
                 // separate connection and cookie. The cookie stored on the helper is what remove
                 // later passes to Unadvise. If Advise throws, the helper is never added to the
                 // list.
-                m_ConnectionPoint.Advise(_ISrvrSessionEvents_SinkHelper, out _ISrvrSessionEvents_SinkHelper.m_dwCookie);
-                _ISrvrSessionEvents_SinkHelper.m_OnLoginDelegate = h;
-                m_aEventSinkHelpers.Add(_ISrvrSessionEvents_SinkHelper);
+                m_ConnectionPoint.Advise(sinkHelper, out sinkHelper.m_dwCookie);
+                sinkHelper.m_OnLoginDelegate = h;
+                m_aEventSinkHelpers.Add(sinkHelper);
             }
             finally
             {
@@ -558,15 +558,15 @@ namespace PelnoLin
                     int count = m_aEventSinkHelpers.Count;
                     for (int i = 0; i < count; i++)
                     {
-                        _ISrvrSessionEvents_SinkHelper _ISrvrSessionEvents_SinkHelper = (_ISrvrSessionEvents_SinkHelper)m_aEventSinkHelpers[i];
+                        _ISrvrSessionEvents_SinkHelper sinkHelper = (_ISrvrSessionEvents_SinkHelper)m_aEventSinkHelpers[i];
                         // A helper carries only the delegate of the event it was added for, and
                         // its other delegate fields stay null. The null check therefore skips
                         // helpers of other events. Equals compares target and method, so a
                         // different delegate instance built from the same method also matches.
-                        if (_ISrvrSessionEvents_SinkHelper.m_OnLoginDelegate != null && _ISrvrSessionEvents_SinkHelper.m_OnLoginDelegate.Equals(h))
+                        if (sinkHelper.m_OnLoginDelegate != null && sinkHelper.m_OnLoginDelegate.Equals(h))
                         {
                             m_aEventSinkHelpers.RemoveAt(i);
-                            m_ConnectionPoint.Unadvise(_ISrvrSessionEvents_SinkHelper.m_dwCookie);
+                            m_ConnectionPoint.Unadvise(sinkHelper.m_dwCookie);
                             // count was read before RemoveAt, so 1 means the list is now empty.
                             // The connection point is then released and both fields are nulled, so
                             // the next add starts over through Init.
@@ -599,10 +599,10 @@ namespace PelnoLin
                 {
                     this.Init();
                 }
-                _ISrvrSessionEvents_SinkHelper _ISrvrSessionEvents_SinkHelper = new _ISrvrSessionEvents_SinkHelper();
-                m_ConnectionPoint.Advise(_ISrvrSessionEvents_SinkHelper, out _ISrvrSessionEvents_SinkHelper.m_dwCookie);
-                _ISrvrSessionEvents_SinkHelper.m_OnConnectionLostDelegate = h;
-                m_aEventSinkHelpers.Add(_ISrvrSessionEvents_SinkHelper);
+                _ISrvrSessionEvents_SinkHelper sinkHelper = new _ISrvrSessionEvents_SinkHelper();
+                m_ConnectionPoint.Advise(sinkHelper, out sinkHelper.m_dwCookie);
+                sinkHelper.m_OnConnectionLostDelegate = h;
+                m_aEventSinkHelpers.Add(sinkHelper);
             }
             finally
             {
@@ -620,11 +620,11 @@ namespace PelnoLin
                     int count = m_aEventSinkHelpers.Count;
                     for (int i = 0; i < count; i++)
                     {
-                        _ISrvrSessionEvents_SinkHelper _ISrvrSessionEvents_SinkHelper = (_ISrvrSessionEvents_SinkHelper)m_aEventSinkHelpers[i];
-                        if (_ISrvrSessionEvents_SinkHelper.m_OnConnectionLostDelegate != null && _ISrvrSessionEvents_SinkHelper.m_OnConnectionLostDelegate.Equals(h))
+                        _ISrvrSessionEvents_SinkHelper sinkHelper = (_ISrvrSessionEvents_SinkHelper)m_aEventSinkHelpers[i];
+                        if (sinkHelper.m_OnConnectionLostDelegate != null && sinkHelper.m_OnConnectionLostDelegate.Equals(h))
                         {
                             m_aEventSinkHelpers.RemoveAt(i);
-                            m_ConnectionPoint.Unadvise(_ISrvrSessionEvents_SinkHelper.m_dwCookie);
+                            m_ConnectionPoint.Unadvise(sinkHelper.m_dwCookie);
                             if (count == 1)
                             {
                                 Marshal.ReleaseComObject(m_ConnectionPoint);
@@ -651,10 +651,10 @@ namespace PelnoLin
                 {
                     this.Init();
                 }
-                _ISrvrSessionEvents_SinkHelper _ISrvrSessionEvents_SinkHelper = new _ISrvrSessionEvents_SinkHelper();
-                m_ConnectionPoint.Advise(_ISrvrSessionEvents_SinkHelper, out _ISrvrSessionEvents_SinkHelper.m_dwCookie);
-                _ISrvrSessionEvents_SinkHelper.m_OnMessageDelegate = h;
-                m_aEventSinkHelpers.Add(_ISrvrSessionEvents_SinkHelper);
+                _ISrvrSessionEvents_SinkHelper sinkHelper = new _ISrvrSessionEvents_SinkHelper();
+                m_ConnectionPoint.Advise(sinkHelper, out sinkHelper.m_dwCookie);
+                sinkHelper.m_OnMessageDelegate = h;
+                m_aEventSinkHelpers.Add(sinkHelper);
             }
             finally
             {
@@ -672,11 +672,11 @@ namespace PelnoLin
                     int count = m_aEventSinkHelpers.Count;
                     for (int i = 0; i < count; i++)
                     {
-                        _ISrvrSessionEvents_SinkHelper _ISrvrSessionEvents_SinkHelper = (_ISrvrSessionEvents_SinkHelper)m_aEventSinkHelpers[i];
-                        if (_ISrvrSessionEvents_SinkHelper.m_OnMessageDelegate != null && _ISrvrSessionEvents_SinkHelper.m_OnMessageDelegate.Equals(h))
+                        _ISrvrSessionEvents_SinkHelper sinkHelper = (_ISrvrSessionEvents_SinkHelper)m_aEventSinkHelpers[i];
+                        if (sinkHelper.m_OnMessageDelegate != null && sinkHelper.m_OnMessageDelegate.Equals(h))
                         {
                             m_aEventSinkHelpers.RemoveAt(i);
-                            m_ConnectionPoint.Unadvise(_ISrvrSessionEvents_SinkHelper.m_dwCookie);
+                            m_ConnectionPoint.Unadvise(sinkHelper.m_dwCookie);
                             if (count == 1)
                             {
                                 Marshal.ReleaseComObject(m_ConnectionPoint);
@@ -703,10 +703,10 @@ namespace PelnoLin
                 {
                     this.Init();
                 }
-                _ISrvrSessionEvents_SinkHelper _ISrvrSessionEvents_SinkHelper = new _ISrvrSessionEvents_SinkHelper();
-                m_ConnectionPoint.Advise(_ISrvrSessionEvents_SinkHelper, out _ISrvrSessionEvents_SinkHelper.m_dwCookie);
-                _ISrvrSessionEvents_SinkHelper.m_OnStatusMessageDelegate = h;
-                m_aEventSinkHelpers.Add(_ISrvrSessionEvents_SinkHelper);
+                _ISrvrSessionEvents_SinkHelper sinkHelper = new _ISrvrSessionEvents_SinkHelper();
+                m_ConnectionPoint.Advise(sinkHelper, out sinkHelper.m_dwCookie);
+                sinkHelper.m_OnStatusMessageDelegate = h;
+                m_aEventSinkHelpers.Add(sinkHelper);
             }
             finally
             {
@@ -724,11 +724,11 @@ namespace PelnoLin
                     int count = m_aEventSinkHelpers.Count;
                     for (int i = 0; i < count; i++)
                     {
-                        _ISrvrSessionEvents_SinkHelper _ISrvrSessionEvents_SinkHelper = (_ISrvrSessionEvents_SinkHelper)m_aEventSinkHelpers[i];
-                        if (_ISrvrSessionEvents_SinkHelper.m_OnStatusMessageDelegate != null && _ISrvrSessionEvents_SinkHelper.m_OnStatusMessageDelegate.Equals(h))
+                        _ISrvrSessionEvents_SinkHelper sinkHelper = (_ISrvrSessionEvents_SinkHelper)m_aEventSinkHelpers[i];
+                        if (sinkHelper.m_OnStatusMessageDelegate != null && sinkHelper.m_OnStatusMessageDelegate.Equals(h))
                         {
                             m_aEventSinkHelpers.RemoveAt(i);
-                            m_ConnectionPoint.Unadvise(_ISrvrSessionEvents_SinkHelper.m_dwCookie);
+                            m_ConnectionPoint.Unadvise(sinkHelper.m_dwCookie);
                             if (count == 1)
                             {
                                 Marshal.ReleaseComObject(m_ConnectionPoint);
