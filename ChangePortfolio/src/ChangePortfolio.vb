@@ -14,7 +14,7 @@ Public Module GlobalModule
     Public TimeRange As Integer = 2 '1 year 
     Public DataInterval As Integer = 1 'Daily bars
     'Portfolio strings array
-    Public pstrings() As String = {("Financial P/L Only"), ("Uncovered Deliverable Positions Only"), "Non-Dividend Paying Deliverable Positions Only", (ClientModule.ExciseTax), "Deliverable Positions Only", (ClientModule.MarketValue), ("Non-Zero Deliverable Positions Only"), (ClientModule.RateOfReturn), (ClientModule.AnnualizedRateOfReturn)}
+    Public pstrings() As String = {"Financial P/L Only", "Uncovered Deliverable Positions Only", "Non-Dividend Paying Deliverable Positions Only", ClientModule.ExciseTax, "Deliverable Positions Only", ClientModule.MarketValue, "Non-Zero Deliverable Positions Only", ClientModule.RateOfReturn, ClientModule.AnnualizedRateOfReturn}
 
 End Module
 

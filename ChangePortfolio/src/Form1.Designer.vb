@@ -21,7 +21,7 @@ Partial Class Form1
     Private Sub InitializeComponent()
         Me.components = New System.ComponentModel.Container
         Me.btnConnect = New System.Windows.Forms.Button
-        Me.ListBox1 = New System.Windows.Forms.ListBox
+        Me.lbConsole = New System.Windows.Forms.ListBox
         Me.Timer1 = New System.Windows.Forms.Timer(Me.components)
         Me.btnDisconnect = New System.Windows.Forms.Button
         Me.dgClients = New System.Windows.Forms.DataGridView
@@ -73,13 +73,13 @@ Partial Class Form1
         Me.btnConnect.Text = "Connect"
         Me.btnConnect.UseVisualStyleBackColor = True
         '
-        'ListBox1
+        'lbConsole
         '
-        Me.ListBox1.FormattingEnabled = True
-        Me.ListBox1.Location = New System.Drawing.Point(12, 498)
-        Me.ListBox1.Name = "ListBox1"
-        Me.ListBox1.Size = New System.Drawing.Size(897, 95)
-        Me.ListBox1.TabIndex = 1
+        Me.lbConsole.FormattingEnabled = True
+        Me.lbConsole.Location = New System.Drawing.Point(12, 498)
+        Me.lbConsole.Name = "lbConsole"
+        Me.lbConsole.Size = New System.Drawing.Size(897, 95)
+        Me.lbConsole.TabIndex = 1
         '
         'Timer1
         '
@@ -426,7 +426,7 @@ Partial Class Form1
         Me.Controls.Add(Me.dgAccount)
         Me.Controls.Add(Me.dgClients)
         Me.Controls.Add(Me.btnDisconnect)
-        Me.Controls.Add(Me.ListBox1)
+        Me.Controls.Add(Me.lbConsole)
         Me.Controls.Add(Me.btnConnect)
         Me.Name = "Form1"
         Me.Text = "Form1"
@@ -439,7 +439,7 @@ Partial Class Form1
 
     End Sub
     Friend WithEvents btnConnect As System.Windows.Forms.Button
-    Friend WithEvents ListBox1 As System.Windows.Forms.ListBox
+    Friend WithEvents lbConsole As System.Windows.Forms.ListBox
     Friend WithEvents Timer1 As System.Windows.Forms.Timer
     Friend WithEvents btnDisconnect As System.Windows.Forms.Button
     Friend WithEvents dgClients As System.Windows.Forms.DataGridView

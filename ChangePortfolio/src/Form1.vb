@@ -16,7 +16,7 @@ Public Class Form1
 
     Public Sub New()
         InitializeComponent()
-        AddHandler btnConnect.Click, AddressOf Button1_Click
+        AddHandler btnConnect.Click, AddressOf btnConnect_Click
         AddHandler btnAccounts.Click, AddressOf btnAccounts_Click
         AddHandler btnPortfolio.Click, AddressOf btnPortfolio_Click
         AddHandler btnSend.Click, AddressOf btnSend_Click
@@ -26,7 +26,7 @@ Public Class Form1
     ''' Connects a new session with the login fields, waits a second for the login, and then
     ''' requests the client list.
     ''' </summary>
-    Private Sub Button1_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub btnConnect_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
         Session = CreateObject("PelnoLin.SrvrSession")
         AddHandler Session.OnLogin, AddressOf Session_OnLogin
         AddHandler Session.OnConnectionLost, AddressOf Session_OnConnectionLost
@@ -102,15 +102,15 @@ Public Class Form1
     ''' Adds a line to the log and shows or hides the log; ThreadSafeInvocation.ShowStatus calls it.
     ''' </summary>
     Public Sub SetErrorEventLogStatus(ByVal text As String, ByVal show As Boolean)
-        ListBox1.Items.Add(text)
-        ListBox1.SelectedIndex = ListBox1.Items.Count - 1
-        ListBox1.Visible = show
+        lbConsole.Items.Add(text)
+        lbConsole.SelectedIndex = lbConsole.Items.Count - 1
+        lbConsole.Visible = show
     End Sub
 
     Public Sub Session_OnLogin(ByVal LoginResult As Integer)
-        ListBox1.Items.Add("Login with result " & LoginResult)
+        lbConsole.Items.Add("Login with result " & LoginResult)
         ' Selecting the last item keeps the newest log line in view.
-        ListBox1.SelectedIndex = ListBox1.Items.Count - 1
+        lbConsole.SelectedIndex = lbConsole.Items.Count - 1
         connresult = LoginResult
         If LoginResult = 0 Then
             btnConnect.Enabled = False
@@ -121,20 +121,20 @@ Public Class Form1
 
     'Обработка сообщений от сервера
     Public Sub Session_OnMessage(ByVal Message As Object)
-        ListBox1.Items.Add(" Message( [" & Message.Count & "], " & Message.Command & ", " & Message.Value(1) & ")")
-        ListBox1.SelectedIndex = ListBox1.Items.Count - 1
+        lbConsole.Items.Add(" Message( [" & Message.Count & "], " & Message.Command & ", " & Message.Value(1) & ")")
+        lbConsole.SelectedIndex = lbConsole.Items.Count - 1
     End Sub
 
     'Обработка сообщений от сервера
     Public Sub Session_OnStatusMessage(ByVal Message As Object)
-        ListBox1.Items.Add(" StatusMessage( [" & Message.Code & "], " & Message.Class & ", " & Message.Description & ")")
-        ListBox1.SelectedIndex = ListBox1.Items.Count - 1
+        lbConsole.Items.Add(" StatusMessage( [" & Message.Code & "], " & Message.Class & ", " & Message.Description & ")")
+        lbConsole.SelectedIndex = lbConsole.Items.Count - 1
     End Sub
 
 
     Public Sub Session_OnConnectionLost()
-        ListBox1.Items.Add("Connection lost")
-        ListBox1.SelectedIndex = ListBox1.Items.Count - 1
+        lbConsole.Items.Add("Connection lost")
+        lbConsole.SelectedIndex = lbConsole.Items.Count - 1
         ' Puts the buttons back to their state before login.
         btnConnect.Enabled = True
         btnDisconnect.Enabled = False
@@ -179,10 +179,6 @@ Public Class Form1
     ''' the grid is ignored.
     ''' </summary>
     Public Sub Portfolio_OnModify(ByVal DataRow As Object, ByVal TableName As String)
-        Dim ins As Object
-        ins = DataRow.Item("I_NAME")
-        ins = DataRow.Item("I_CURRENT_PORTFOLIO")
-        ins = DataRow.Item("I_RID")
         For j = 0 To dgPortfolio.RowCount - 1
             If dgPortfolio("clmnRid", j).Value = DataRow.Item("I_RID") Then
                 dgPortfolio("clmnPortfolio", j).Value = DataRow.Item("I_CURRENT_PORTFOLIO")

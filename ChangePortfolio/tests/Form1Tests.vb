@@ -32,7 +32,7 @@ Public Class Form1Tests
         Using server As PelnoLinServer.TradingServer = StartServer(), form As ChangePortfolio.Form1 = Connect(server, "secret")
             Dim clients As DataGridView = Find(Of DataGridView)(form, "dgClients")
             Assert.True(WaitFor(Function() clients.RowCount = 3))
-            Assert.True(Logged(Find(Of ListBox)(form, "ListBox1"), "Login with result 0"))
+            Assert.True(Logged(Find(Of ListBox)(form, "lbConsole"), "Login with result 0"))
             Assert.Equal("Иванов Иван Иванович", clients("clmnUsers", 0).Value)
             Assert.Equal("C002", clients("clmnCode", 1).Value)
             Assert.True(Find(Of Button)(form, "btnDisconnect").Enabled)
@@ -43,7 +43,7 @@ Public Class Form1Tests
     <Fact>
     Public Sub Connect_WithWrongPassword_IsRefused_AndTheConnectionLost()
         Using server As PelnoLinServer.TradingServer = StartServer(), form As ChangePortfolio.Form1 = Connect(server, "wrong")
-            Dim log As ListBox = Find(Of ListBox)(form, "ListBox1")
+            Dim log As ListBox = Find(Of ListBox)(form, "lbConsole")
             Assert.True(WaitFor(Function() Logged(log, "Connection lost")))
             Assert.True(Logged(log, "Login with result 1"))
             Assert.Equal(0, Find(Of DataGridView)(form, "dgClients").RowCount)
@@ -93,7 +93,7 @@ Public Class Form1Tests
     Public Sub SendQuery_ChangesTheHolding_InTheGrid()
         Using server As PelnoLinServer.TradingServer = StartServer(), form As ChangePortfolio.Form1 = OpenPortfolio(server, "EQBR")
             Dim portfolio As DataGridView = Find(Of DataGridView)(form, "dgPortfolio")
-            Dim log As ListBox = Find(Of ListBox)(form, "ListBox1")
+            Dim log As ListBox = Find(Of ListBox)(form, "lbConsole")
             Assert.Equal("100000", portfolio("clmnPortfolio", 0).Value)
             Find(Of NumericUpDown)(form, "numValue").Value = 500
             Find(Of Button)(form, "btnSend").PerformClick()
@@ -111,7 +111,7 @@ Public Class Form1Tests
         Using server As PelnoLinServer.TradingServer = StartServer(), form As ChangePortfolio.Form1 = OpenPortfolio(server, "EQBR")
             Find(Of TextBox)(form, "tbInstrumentName").Text = ""
             Find(Of Button)(form, "btnSend").PerformClick()
-            Assert.True(WaitFor(Function() Logged(Find(Of ListBox)(form, "ListBox1"), " StatusMessage( [3], 1, No instrument given)")))
+            Assert.True(WaitFor(Function() Logged(Find(Of ListBox)(form, "lbConsole"), " StatusMessage( [3], 1, No instrument given)")))
             Assert.Equal("100000", Find(Of DataGridView)(form, "dgPortfolio")("clmnPortfolio", 0).Value)
         End Using
     End Sub
@@ -119,7 +119,7 @@ Public Class Form1Tests
     <Fact>
     Public Sub Disconnect_LosesTheConnection_AndConnectWorksAgain()
         Using server As PelnoLinServer.TradingServer = StartServer(), form As ChangePortfolio.Form1 = Connect(server, "secret")
-            Dim log As ListBox = Find(Of ListBox)(form, "ListBox1")
+            Dim log As ListBox = Find(Of ListBox)(form, "lbConsole")
             Assert.True(WaitFor(Function() Find(Of Button)(form, "btnDisconnect").Enabled))
             Find(Of Button)(form, "btnDisconnect").PerformClick()
             Assert.True(WaitFor(Function() Logged(log, "Connection lost")))
@@ -138,7 +138,7 @@ Public Class Form1Tests
             form.Show()
             Dim worker As New Threading.Thread(Sub() ChangePortfolio.ThreadSafeInvocation.ShowStatus(form, "Status from a worker", True))
             worker.Start()
-            Assert.True(WaitFor(Function() Logged(Find(Of ListBox)(form, "ListBox1"), "Status from a worker" & Environment.NewLine)))
+            Assert.True(WaitFor(Function() Logged(Find(Of ListBox)(form, "lbConsole"), "Status from a worker" & Environment.NewLine)))
             worker.Join()
         End Using
     End Sub
