@@ -53,15 +53,15 @@ namespace TestCOM
 		private System.Windows.Forms.Button btClearFilters;
 		private System.Windows.Forms.ListBox lbMessages;
 		private System.Windows.Forms.Label lblMessages;
-		private System.Windows.Forms.TextBox textBox1;
-		private System.Windows.Forms.Label label1;
+		private System.Windows.Forms.TextBox tbTableName;
+		private System.Windows.Forms.Label lblTableName;
 		private System.Windows.Forms.Button btnTransaction;
 		private System.Windows.Forms.Button btnOpenCatalog;
 		private System.Windows.Forms.OpenFileDialog ofdCatalog;
 		private System.Windows.Forms.TextBox tbCatalogPath;
 		private System.Windows.Forms.Label lblServerKey;
 		private System.Windows.Forms.Label lblUserKey;
-		private System.Windows.Forms.CheckBox checkBox1;
+		private System.Windows.Forms.CheckBox cbCrypto;
 		private System.Windows.Forms.Button btnCryptoLibrary;
 		private System.Windows.Forms.TextBox tbServerKey;
 		private System.Windows.Forms.TextBox tbUserKey;
@@ -122,11 +122,11 @@ namespace TestCOM
 			this.btnCryptoLibrary = new System.Windows.Forms.Button();
 			this.lblServerKey = new System.Windows.Forms.Label();
 			this.lblUserKey = new System.Windows.Forms.Label();
-			this.checkBox1 = new System.Windows.Forms.CheckBox();
+			this.cbCrypto = new System.Windows.Forms.CheckBox();
 			this.tbCatalogPath = new System.Windows.Forms.TextBox();
 			this.btnOpenCatalog = new System.Windows.Forms.Button();
-			this.label1 = new System.Windows.Forms.Label();
-			this.textBox1 = new System.Windows.Forms.TextBox();
+			this.lblTableName = new System.Windows.Forms.Label();
+			this.tbTableName = new System.Windows.Forms.TextBox();
 			this.tbPassword = new System.Windows.Forms.TextBox();
 			this.tbLoginName = new System.Windows.Forms.TextBox();
 			this.tbPort = new System.Windows.Forms.TextBox();
@@ -156,7 +156,7 @@ namespace TestCOM
 			this.btnConnect.Size = new System.Drawing.Size(89, 20);
 			this.btnConnect.TabIndex = 0;
 			this.btnConnect.Text = "Connect";
-			this.btnConnect.Click += new System.EventHandler(this.button1_Click);
+			this.btnConnect.Click += new System.EventHandler(this.btnConnect_Click);
 			// 
 			// btnDisconnect
 			// 
@@ -177,11 +177,11 @@ namespace TestCOM
 			this.gbConnectionSettings.Controls.Add(this.btnCryptoLibrary);
 			this.gbConnectionSettings.Controls.Add(this.lblServerKey);
 			this.gbConnectionSettings.Controls.Add(this.lblUserKey);
-			this.gbConnectionSettings.Controls.Add(this.checkBox1);
+			this.gbConnectionSettings.Controls.Add(this.cbCrypto);
 			this.gbConnectionSettings.Controls.Add(this.tbCatalogPath);
 			this.gbConnectionSettings.Controls.Add(this.btnOpenCatalog);
-			this.gbConnectionSettings.Controls.Add(this.label1);
-			this.gbConnectionSettings.Controls.Add(this.textBox1);
+			this.gbConnectionSettings.Controls.Add(this.lblTableName);
+			this.gbConnectionSettings.Controls.Add(this.tbTableName);
 			this.gbConnectionSettings.Controls.Add(this.tbPassword);
 			this.gbConnectionSettings.Controls.Add(this.tbLoginName);
 			this.gbConnectionSettings.Controls.Add(this.tbPort);
@@ -273,16 +273,16 @@ namespace TestCOM
 			this.lblUserKey.TabIndex = 21;
 			this.lblUserKey.Text = "User key";
 			// 
-			// checkBox1
+			// cbCrypto
 			// 
-			this.checkBox1.AutoSize = true;
-			this.checkBox1.Location = new System.Drawing.Point(4, 164);
-			this.checkBox1.Name = "checkBox1";
-			this.checkBox1.Size = new System.Drawing.Size(123, 17);
-			this.checkBox1.TabIndex = 18;
-			this.checkBox1.Text = "Enable cryptography";
-			this.checkBox1.UseVisualStyleBackColor = true;
-			this.checkBox1.CheckedChanged += new System.EventHandler(this.checkBox1_CheckedChanged);
+			this.cbCrypto.AutoSize = true;
+			this.cbCrypto.Location = new System.Drawing.Point(4, 164);
+			this.cbCrypto.Name = "cbCrypto";
+			this.cbCrypto.Size = new System.Drawing.Size(123, 17);
+			this.cbCrypto.TabIndex = 18;
+			this.cbCrypto.Text = "Enable cryptography";
+			this.cbCrypto.UseVisualStyleBackColor = true;
+			this.cbCrypto.CheckedChanged += new System.EventHandler(this.cbCrypto_CheckedChanged);
 			// 
 			// tbCatalogPath
 			// 
@@ -302,21 +302,21 @@ namespace TestCOM
 			this.btnOpenCatalog.UseVisualStyleBackColor = true;
 			this.btnOpenCatalog.Click += new System.EventHandler(this.btnOpenCatalog_Click);
 			// 
-			// label1
+			// lblTableName
 			// 
-			this.label1.Location = new System.Drawing.Point(8, 117);
-			this.label1.Name = "label1";
-			this.label1.Size = new System.Drawing.Size(88, 16);
-			this.label1.TabIndex = 16;
-			this.label1.Text = "Table Name";
+			this.lblTableName.Location = new System.Drawing.Point(8, 117);
+			this.lblTableName.Name = "lblTableName";
+			this.lblTableName.Size = new System.Drawing.Size(88, 16);
+			this.lblTableName.TabIndex = 16;
+			this.lblTableName.Text = "Table Name";
 			// 
-			// textBox1
+			// tbTableName
 			// 
-			this.textBox1.Location = new System.Drawing.Point(116, 114);
-			this.textBox1.Name = "textBox1";
-			this.textBox1.Size = new System.Drawing.Size(202, 20);
-			this.textBox1.TabIndex = 15;
-			this.textBox1.Text = "ORDERS";
+			this.tbTableName.Location = new System.Drawing.Point(116, 114);
+			this.tbTableName.Name = "tbTableName";
+			this.tbTableName.Size = new System.Drawing.Size(202, 20);
+			this.tbTableName.TabIndex = 15;
+			this.tbTableName.Text = "ORDERS";
 			// 
 			// tbPassword
 			// 
@@ -527,14 +527,14 @@ namespace TestCOM
 				
 				// The header shows the value count, the command and value 1, followed by
 				// separator/value pairs.
-				string tempStr = " Message( [" + pMsg.Count().ToString() + "], " + pMsg.Command().ToString() + ", " + pMsg.Value(1).ToString() + ") ";
+				string line = " Message( [" + pMsg.Count().ToString() + "], " + pMsg.Command().ToString() + ", " + pMsg.Value(1).ToString() + ") ";
 
 				for (int i = 0; i < (pMsg.Count() - 1); i++)
 				{
-					tempStr += " : " + pMsg.Separator(i) + " : " + pMsg.Value(i);
+					line += " : " + pMsg.Separator(i) + " : " + pMsg.Value(i);
 				}
 
-				lbMessages.Items.Add(tempStr);
+				lbMessages.Items.Add(line);
 			}
 			catch (Exception)
 			{
@@ -542,15 +542,15 @@ namespace TestCOM
 				{
 					PelnoLin.Message pMsg = (PelnoLin.Message)Msg;
 
-					string tempStr = " Message( [" + pMsg.Count().ToString() + "], " +
+					string line = " Message( [" + pMsg.Count().ToString() + "], " +
 						pMsg.Command().ToString() + ", " + pMsg.Value(1).ToString() + ") ";
 
 					for (int i = 0; i < (pMsg.Count() - 1); i++)
 					{
-						tempStr += " : " + pMsg.Separator(i) + " : " + pMsg.Value(i);
+						line += " : " + pMsg.Separator(i) + " : " + pMsg.Value(i);
 					}
 
-					lbMessages.Items.Add(tempStr);
+					lbMessages.Items.Add(line);
 				}
 				catch (Exception)
 				{
@@ -575,7 +575,7 @@ namespace TestCOM
 			connectionsNum++;
 			lblConnectionStatuseMsg.Text = "Logged";
 			
-			tableName = textBox1.Text;
+			tableName = tbTableName.Text;
 
 			// An "ORDERS" table is opened as a filter request and read with GetData. Any other
 			// name is opened as an open request and read with GetSlice. Both branches below must
@@ -632,7 +632,7 @@ namespace TestCOM
 		/// Connects the session with the form's settings and a new table object, whose data and
 		/// update events fill the grid. SrvrSession_OnLogin opens the table.
 		/// </summary>
-		private void button1_Click(object sender, System.EventArgs e)
+		private void btnConnect_Click(object sender, System.EventArgs e)
 		{
 			if (!Connected)
 			{
@@ -829,13 +829,13 @@ namespace TestCOM
 
 					// The same field argument is passed for every ticker. Each ticker is added to
 					// update filter 0 as an OR'ed equality condition.
-					object data=1;
+					object field=1;
 					for(int i = 0; i < set.selectedTickersArrey.Length; i++)
 					{
 						selectedTickersArray[k + i] = set.selectedTickersArrey[i];
 						
-						object tempObj1 = set.selectedTickersArrey[i];
-						tblFev.AddUpdateFilter(0, ELogicalOperation.logOr, ref data, ECondition.conEqual, ref tempObj1);
+						object ticker = set.selectedTickersArrey[i];
+						tblFev.AddUpdateFilter(0, ELogicalOperation.logOr, ref field, ECondition.conEqual, ref ticker);
 					}
 					SetFilter = true;	
 				}
@@ -862,12 +862,12 @@ namespace TestCOM
 			}
 		}
 
-		private void checkBox1_CheckedChanged(object sender, System.EventArgs e)
+		private void cbCrypto_CheckedChanged(object sender, System.EventArgs e)
 		{
 			// Key and library values are copied from the text boxes only at the moment the box is
 			// checked. Later typing in those boxes is not picked up, but the browse buttons do
 			// update the fields.
-			if (checkBox1.Checked)
+			if (cbCrypto.Checked)
 			{
 				btnKeyBase.Enabled = true;
 				lblUserKey.Enabled = true;

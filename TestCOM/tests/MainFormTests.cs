@@ -93,7 +93,7 @@ namespace TestCOM.Tests
 			Find<TextBox>(form, "tbServerAddress").Text = "127.0.0.1";
 			Find<TextBox>(form, "tbPort").Text = server.Port.ToString();
 			Find<TextBox>(form, "tbPassword").Text = "secret";
-			Find<TextBox>(form, "textBox1").Text = table;
+			Find<TextBox>(form, "tbTableName").Text = table;
 			Click(form, "btnConnect");
 			return form;
 		}
@@ -222,11 +222,11 @@ namespace TestCOM.Tests
 		public void Crypto_StartsBeforeConnect_WithTheKeyFields()
 		{
 			using (TradingServer server = StartServer())
-			using (MainForm keyed = Connect(server, "ORDERS", f => Find<CheckBox>(f, "checkBox1").Checked = true))
+			using (MainForm keyed = Connect(server, "ORDERS", f => Find<CheckBox>(f, "cbCrypto").Checked = true))
 			using (MainForm keyless = Connect(server, "ORDERS", f =>
 			{
 				Find<TextBox>(f, "tbUserKey").Text = "";
-				Find<CheckBox>(f, "checkBox1").Checked = true;
+				Find<CheckBox>(f, "cbCrypto").Checked = true;
 			}))
 			{
 				Assert.True(Find<TextBox>(keyed, "tbUserKey").Enabled);
